@@ -1,0 +1,32 @@
+Partial Public Class FoodEditBox
+    Friend WithEvents DescLabel As System.Windows.Forms.Label
+    Friend WithEvents PortLabel As System.Windows.Forms.Label
+    Friend WithEvents WtLabel As System.Windows.Forms.Label
+    Friend WithEvents CalLabel As System.Windows.Forms.Label
+    Friend WithEvents ProLabel As System.Windows.Forms.Label
+    Friend WithEvents FatLabel As System.Windows.Forms.Label
+    Friend WithEvents CrbLabel As System.Windows.Forms.Label
+    Friend WithEvents FibLabel As System.Windows.Forms.Label
+    Friend WithEvents SodLabel As System.Windows.Forms.Label
+    Friend WithEvents HelpIcon As SolveVex.ColorButtons
+    Friend WithEvents ChoLabel As System.Windows.Forms.Label
+    Friend WithEvents Pullmode As System.Windows.Forms.CheckBox
+    Friend WithEvents DescTB As SolveVex.TextBoxPlus
+    Friend WithEvents PortTB As SolveVex.TextBoxPlus
+    Friend WithEvents CalTB As SolveVex.TextBoxPlus
+    Friend WithEvents ProTB As SolveVex.TextBoxPlus
+    Friend WithEvents FatTB As SolveVex.TextBoxPlus
+    Friend WithEvents CrbTB As SolveVex.TextBoxPlus
+    Friend WithEvents FinishB As SolveVex.ColorButtons
+    Friend WithEvents FibTB As SolveVex.TextBoxPlus
+    Friend WithEvents PasteAddClipMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents PasteClipMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents ClipMenu As System.Windows.Forms.ContextMenu
+    Friend WithEvents ImportBox As AlroRia.KR.Importer
+    Friend WithEvents CancelB As SolveVex.ColorButtons
+    Friend WithEvents ActionLabel As System.Windows.Forms.Label
+    Friend WithEvents SodTB As SolveVex.TextBoxPlus
+    Friend WithEvents ChoTB As SolveVex.TextBoxPlus
+    Friend WithEvents ImportB As SolveVex.ColorButtons
+    Friend WithEvents ImportCB As System.Windows.Forms.CheckBox
+End Class
