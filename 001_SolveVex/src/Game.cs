@@ -45,7 +45,7 @@ namespace SolveVex
 		public static PPCSounds click=new PPCSounds("WaveFiles.click.wav");
 		public static PPCSounds page=new PPCSounds("WaveFiles.page.wav");
 		public static PPCSounds buttonpush=new PPCSounds("WaveFiles.ButtonPush.wav");
-		public static PPCSounds keyclick=new PPCSounds("WaveFiles.KeyClick.wav");
+		public static PPCSounds keyclicksound=new PPCSounds("WaveFiles.KeyClick.wav");
 		public static PPCSounds add=new PPCSounds("WaveFiles.Add.wav");
 		public static PPCSounds tick=new PPCSounds("WaveFiles.tick.wav");
 		/// <summary>

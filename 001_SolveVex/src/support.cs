@@ -97,7 +97,7 @@ namespace SolveVex
         public static string apppath()
         {
             string codeBase = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase;
-            string pname = System.IO.Path.GetDirectoryName(codeBase);
+            string pname = System.IO.Path.GetDirectoryName(new Uri(codeBase).LocalPath);
             return pname + "\\";
         }
 

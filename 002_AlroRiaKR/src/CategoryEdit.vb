@@ -125,7 +125,7 @@ Public Class CategoryEdit
             tstr = Mid(tstr, 1, 14)
             EditBox.Text = "          " + tstr
             EditBox.SelectionStart = 24
-        ElseIf tstr.Length = 1 AndAlso (Asc(tstr) >= 41) And (Asc(tstr) <= 122) Then
+        ElseIf tstr.Length = 1 AndAlso (Asc(tstr) >= 41) AndAlso (Asc(tstr) <= 122) Then
             tstr = tstr.ToUpper
             EditBox.Text = "          " + tstr
             EditBox.SelectionStart = 24

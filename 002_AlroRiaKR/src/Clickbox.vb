@@ -26,7 +26,7 @@ Public Class ClickBox
     Private mText2 As String
     Private mValue As Integer = 1
     Private mMaxValue As Integer = 2
-    Private mText As String
+    Private mText As String = ""
 
     Sub New()
         Me.Size = New Size(100, 16)

@@ -49,7 +49,7 @@ Public Class Importer
         ItemLabel.Height = 29
         ItemLabel.Width = 74
         ItemLabel.Font = New Drawing.Font("Tahoma", 9, System.Drawing.FontStyle.Bold)
-        ItemLabel.TextAlign = HorizontalAlignment.Left
+        ItemLabel.TextAlign = ContentAlignment.TopLeft
         ItemLabel.Text = "USDA Weight"
         Me.Controls.Add(Me.ItemLabel)
 

@@ -200,6 +200,7 @@ Partial Class MainForm
         Me.Controls.Add(Me.ClipBox)
         Me.Controls.Add(Me.HelpIcon)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Menu = Me.MainMenu1
         Me.Text = "AlroRia"
 

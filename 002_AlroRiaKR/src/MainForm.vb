@@ -264,10 +264,9 @@ Public Class MainForm
         ModNames(ModIndex) = "Current Edit"
         ModIndex = ModIndex + 1
 
-        ' GetFocus returns the handle of the focused native window. ClipBox must get focus first
-        ' so that m_msg targets the hidden text box that every copy and paste goes through.
+        ' m_msg targets the hidden text box that every copy and paste goes through.
         ClipBox.Focus()
-        hwnd = GetFocus()
+        hwnd = ClipBox.Handle
         m_msg = Microsoft.WindowsCE.Forms.Message.Create(hwnd, 0, IntPtr.Zero, IntPtr.Zero)
 
     End Sub

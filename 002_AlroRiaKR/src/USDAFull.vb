@@ -48,9 +48,6 @@ Public Class USDAFull : Inherits Panel
         ' With LargeChange at 7, the highest value the user can scroll to is Maximum - 6, the same
         ' top record lookupcheck uses for the last page.
         RecordScroll.LargeChange = 7
-        RecordScroll.Maximum = maxnum
-        RecordScroll.Minimum = 1
-        RecordScroll.Value = 1
         Me.Controls.Add(RecordScroll)
         Desc = New TextBoxPlus
         Desc.Top = 33 : Desc.Left = 4 : Desc.Height = 32 : Desc.Width = Me.Width - 23
@@ -137,6 +134,9 @@ Public Class USDAFull : Inherits Panel
             myit.Text = ""
             USDARecords.Items.Add(myit)
         Next
+        RecordScroll.Maximum = maxnum
+        RecordScroll.Minimum = 1
+        RecordScroll.Value = 1
         USDAupdate()
         drawUSDA(1)
         mSpeed = 5
@@ -420,7 +420,7 @@ Public Class USDAFull : Inherits Panel
 
     Private Function getmypath() As String
         Dim dataDir As String = System.Reflection.Assembly.GetExecutingAssembly.GetName().CodeBase
-        Dim dirPath As String = IO.Path.GetDirectoryName(dataDir)
+        Dim dirPath As String = IO.Path.GetDirectoryName(New Uri(dataDir).LocalPath)
         Return dirPath
     End Function
 

@@ -94,9 +94,6 @@ Public Class USDAWeight
         ' LargeChange matches the seven visible rows. User scrolling therefore tops out at Maximum
         ' - LargeChange + 1, which equals maxnum - 6.
         RecordScroll.LargeChange = 7
-        RecordScroll.Maximum = maxnum
-        RecordScroll.Minimum = 1
-        RecordScroll.Value = 1
         Me.Controls.Add(RecordScroll)
 
         Desc = New SolveVex.TextBoxPlus
@@ -181,6 +178,9 @@ Public Class USDAWeight
             USDARecords.Items.Add(tlist)
         Next lx
         USDAupdate()
+        RecordScroll.Maximum = maxnum
+        RecordScroll.Minimum = 1
+        RecordScroll.Value = 1
         drawUSDA(1)
         mSpeed = 5
         PopMenu = New ContextMenu
@@ -277,7 +277,7 @@ Public Class USDAWeight
             ' Setting RecordScroll.Value fires ValueChanged, which redraws the rows before the
             ' selection below is applied.
             RecordScroll.Value = maxshown
-            USDARecords.Items(foundrecord - maxshown).Selected = True
+            USDARecords.Items(CInt(foundrecord - maxshown)).Selected = True
         Else
             RecordScroll.Value = foundrecord
             USDARecords.Items(0).Selected = True
@@ -455,7 +455,7 @@ Public Class USDAWeight
 
     Private Function getmypath() As String
         Dim appPath As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
-        Dim myparh As String = System.IO.Path.GetDirectoryName(appPath)
+        Dim myparh As String = System.IO.Path.GetDirectoryName(New Uri(appPath).LocalPath)
         getmypath = myparh
     End Function
 

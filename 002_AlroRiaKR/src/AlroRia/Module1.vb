@@ -205,7 +205,7 @@ New Byte(128) {}, tproc)
 
         aname = [Assembly].GetExecutingAssembly()
         tstr = aname.GetName.CodeBase
-        tstr2 = IO.Path.GetDirectoryName(tstr)
+        tstr2 = IO.Path.GetDirectoryName(New Uri(tstr).LocalPath)
         apppath = (tstr2)
 
 

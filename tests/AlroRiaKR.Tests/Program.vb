@@ -1,0 +1,75 @@
+Imports System.Reflection
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Starts the program as MainForm.Main does and plays the user's part: it answers the message
+''' boxes the program shows and clicks the program's own controls.
+''' </summary>
+Public Module Program
+    Public Answers As New Queue(Of String)
+    Public Messages As New List(Of String)
+    Private WithEvents Answerer As New Timer With {.Interval = 50}
+
+    Public ReadOnly Property Folder As String
+        Get
+            Return Support.apppath()
+        End Get
+    End Property
+
+    ''' <summary>Empties the program's data beside it, as on a first start.</summary>
+    Public Sub ClearData()
+        For Each d In {"Diarys", "Dishes", "Foods"}
+            If Directory.Exists(Folder & d) Then Directory.Delete(Folder & d, True)
+            Directory.CreateDirectory(Folder & d)
+        Next
+        For Each f In {"SList", "Targets", "settings", "Counters"}
+            If File.Exists(Folder & f) Then File.Delete(Folder & f)
+        Next
+    End Sub
+
+    Public Function Start() As MainForm
+        Messages.Clear()
+        Answerer.Start()
+        Dim main As New MainForm()
+        main.Show()
+        Application.DoEvents()
+        Return main
+    End Function
+
+    Public Sub Quit(main As MainForm)
+        main.Close()
+        main.Dispose()
+        Application.DoEvents()
+        Answers.Clear()
+    End Sub
+
+    ''' <summary>Presses the button named by the next queued answer, or the first button.</summary>
+    Private Sub Answer(sender As Object, e As EventArgs) Handles Answerer.Tick
+        For Each f As Form In Application.OpenForms
+            If f.GetType().Name <> "MessageBoxForm" Then Continue For
+            Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+            Dim wanted As String = If(Answers.Count > 0, Answers.Dequeue(), "")
+            For Each c As Control In f.Controls
+                If TypeOf c Is Button AndAlso (wanted = "" OrElse c.Text.Replace("&", "") = wanted) Then
+                    CType(c, Button).PerformClick()
+                    Exit For
+                End If
+            Next
+            Exit For
+        Next
+    End Sub
+
+    ''' <summary>Clicks a control as the pen does: down, up, click.</summary>
+    Public Sub Tap(c As Control)
+        Dim args As New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0)
+        Raise(c, "OnMouseDown", args)
+        Raise(c, "OnMouseUp", args)
+        Raise(c, "OnClick", args)
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Raise(c As Object, method As String, args As EventArgs)
+        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
+    End Sub
+End Module

@@ -1,0 +1,7 @@
+using System.IO;
+using SolveVex;
+using Xunit;
+
+public class KrdbTests
+{
+}
