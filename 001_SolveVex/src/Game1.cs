@@ -52,7 +52,7 @@ namespace SolveVex {
 			this.Height=20;
 
 			// get graphics control
-			tgscreen=this.CreateGraphics();
+			tgscreen=System.Drawing.Graphics.FromImage(new System.Drawing.Bitmap(1,1));
 
 			// create font so we can measure text
 			this.Font=new System.Drawing.Font(this.Font.Name,8.25f,FontStyle.Bold);
@@ -86,7 +86,7 @@ namespace SolveVex {
 			this.Height=tHeight;
 
 			// get graphics control
-			tgscreen=this.CreateGraphics();
+			tgscreen=System.Drawing.Graphics.FromImage(new System.Drawing.Bitmap(1,1));
 
 			// create font so we can measure text
 			this.Font=new System.Drawing.Font(this.Font.Name,8.25f,FontStyle.Bold);
@@ -144,7 +144,7 @@ namespace SolveVex {
 
 			set {
 
-				System.Drawing.Graphics tg=this.CreateGraphics();
+				System.Drawing.Graphics tg=System.Drawing.Graphics.FromImage(new System.Drawing.Bitmap(1,1));
 				uptext=value;
 
 				// The size is measured with the Font set at this moment and truncated to whole
@@ -166,7 +166,7 @@ namespace SolveVex {
 
 			set {
 
-				System.Drawing.Graphics tg=this.CreateGraphics();
+				System.Drawing.Graphics tg=System.Drawing.Graphics.FromImage(new System.Drawing.Bitmap(1,1));
 				downtext=value;
 
 				tf=tg.MeasureString(downtext,this.Font);
@@ -186,7 +186,7 @@ namespace SolveVex {
 
 			set {
 
-				System.Drawing.Graphics tg=this.CreateGraphics();
+				System.Drawing.Graphics tg=System.Drawing.Graphics.FromImage(new System.Drawing.Bitmap(1,1));
 				offtext=value;
 
 				tf=tg.MeasureString(offtext,this.Font);

@@ -57,7 +57,8 @@ namespace SolveVex
 			else if (Game.AutoCap == 1 && char.IsLower(c)
 				&& ((ICaps || FullAutoCaps) && pos == 0 || FullAutoCaps && pos > 0 && Text[pos - 1] == ' '))
 			{
-				e.KeyChar = char.ToUpper(c);
+				e.Handled = true;
+				SelectedText = char.ToUpper(c).ToString();
 			}
 			base.OnKeyPress(e);
 		}

@@ -1065,7 +1065,15 @@ Partial Public Class Diarys
                     If retval <> 6 Then Exit Sub
                     tfood = Val(DiaryDetail.Items(tctrl).SubItems(8).Text)
                     SolveVex.Game.pin.Play()
-                    DeleteMeal(tfood)
+                    Dim Ld As New SolveVex.KRDB
+                    Ld.AddIntegerField(2)
+                    Ld.AddSingleField(7)
+                    Ld.AddStringField(60)   'Desc
+                    Ld.AddStringField(40)   'size
+                    Ld.SetDBOffsettoRecordLen(1)
+                    If Ld.OpenDatabase(SolveVex.Support.apppath() & "Diarys\" & DayFile, FileMode.Open) = 0 Then Exit Sub
+                    Ld.DeleteRecord(tfood)
+                    Ld.CloseDatabase()
                     getdiarydetails(curmealidx, "")
                     Exit For
                 End If

@@ -23,7 +23,7 @@ Public Module Program
             If Directory.Exists(Folder & d) Then Directory.Delete(Folder & d, True)
             Directory.CreateDirectory(Folder & d)
         Next
-        For Each f In {"SList", "Targets", "settings", "Counters"}
+        For Each f In {"SList", "Targets", "Counters"}
             If File.Exists(Folder & f) Then File.Delete(Folder & f)
         Next
     End Sub
@@ -71,5 +71,16 @@ Public Module Program
 
     Public Sub Raise(c As Object, method As String, args As EventArgs)
         c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
+    End Sub
+End Module
+
+Public Module Lists
+    ''' <summary>Selects one row alone, as a tap on the list does.</summary>
+    Public Sub Pick(list As ListView, item As ListViewItem)
+        For Each it As ListViewItem In list.Items
+            If it IsNot item Then it.Selected = False
+        Next
+        item.Selected = True
+        Application.DoEvents()
     End Sub
 End Module
