@@ -474,7 +474,7 @@ Public Class Dishs
         ' "...\Soup1.Dsh", then "...\Soup2.Dsh", always built from the first name.
         Do While (File.Exists(tpath) = True)
             cnt = cnt + 1
-            tpath = t.Replace(".", cnt.ToString & ".")
+            tpath = t.Insert(t.LastIndexOf("."), cnt.ToString)
         Loop
         ' OpenDatabase gives 0 when the file cannot be opened. In that case a name from
         ' GetCountersInc(5) is tried instead.

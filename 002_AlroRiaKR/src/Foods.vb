@@ -222,10 +222,10 @@ Public Class Foods
         dB.AddSingleField(7)
         dB.SetDBOffsettoRecordLen(1)
         ' Inserts a counter before the dot until the name is free. For example, Fruit.Cat becomes
-        ' Fruit1.Cat and then Fruit2.Cat. Replace acts on every dot in the path.
+        ' Fruit1.Cat and then Fruit2.Cat.
         Do Until File.Exists(tpath) = False
             i = i + 1
-            tpath = exten.Replace(".", i.ToString & ".")
+            tpath = exten.Insert(exten.LastIndexOf("."), i.ToString)
         Loop
 
         ea = dB.OpenDatabase(tpath, FileMode.Create)

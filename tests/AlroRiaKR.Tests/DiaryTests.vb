@@ -37,10 +37,7 @@ Public Class DiaryTests
     End Function
 
     Private Function Row(text As String) As ListViewItem
-        For Each it As ListViewItem In diary.DiaryDetail.Items
-            If it.Text.Trim() = text Then Return it
-        Next
-        Return Nothing
+        Return Program.Row(diary.DiaryDetail, text)
     End Function
 
     Private ReadOnly Property DayFile As String

@@ -4,11 +4,13 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Starts the program as MainForm.Main does and plays the user's part: it answers the message
-''' boxes the program shows and clicks the program's own controls.
+''' boxes and dialogs the program shows and clicks the program's own controls.
 ''' </summary>
 Public Module Program
     Public Answers As New Queue(Of String)
     Public Messages As New List(Of String)
+    ''' <summary>What the user does in each next dialog the program shows.</summary>
+    Public Dialogs As New Queue(Of Action(Of Form))
     Private WithEvents Answerer As New Timer With {.Interval = 50}
 
     Public ReadOnly Property Folder As String
@@ -42,12 +44,28 @@ Public Module Program
         main.Dispose()
         Application.DoEvents()
         Answers.Clear()
+        Dialogs.Clear()
+    End Sub
+
+    ''' <summary>Types text into SolveVex's input box and presses Finish, or Cancel for Nothing.</summary>
+    Public Sub InputBoxAnswer(text As String)
+        Dialogs.Enqueue(Sub(f)
+                            Dim box = CType(f, InpBox)
+                            If text IsNot Nothing Then box.Data = text
+                            box.DialogResult = If(text Is Nothing, DialogResult.Cancel, DialogResult.OK)
+                        End Sub)
     End Sub
 
     ''' <summary>Presses the button named by the next queued answer, or the first button.</summary>
     Private Sub Answer(sender As Object, e As EventArgs) Handles Answerer.Tick
         For Each f As Form In Application.OpenForms
-            If f.GetType().Name <> "MessageBoxForm" Then Continue For
+            If f.GetType().Name <> "MessageBoxForm" Then
+                If f.Modal AndAlso Dialogs.Count > 0 Then
+                    Dialogs.Dequeue()(f)
+                    Exit For
+                End If
+                Continue For
+            End If
             Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
             Dim wanted As String = If(Answers.Count > 0, Answers.Dequeue(), "")
             For Each c As Control In f.Controls
@@ -72,9 +90,7 @@ Public Module Program
     Public Sub Raise(c As Object, method As String, args As EventArgs)
         c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
     End Sub
-End Module
 
-Public Module Lists
     ''' <summary>Selects one row alone, as a tap on the list does.</summary>
     Public Sub Pick(list As ListView, item As ListViewItem)
         For Each it As ListViewItem In list.Items
@@ -83,4 +99,12 @@ Public Module Lists
         item.Selected = True
         Application.DoEvents()
     End Sub
+
+    ''' <summary>The row whose text, trimmed, is the given text.</summary>
+    Public Function Row(list As ListView, text As String) As ListViewItem
+        For Each it As ListViewItem In list.Items
+            If it.Text.Trim() = text Then Return it
+        Next
+        Return Nothing
+    End Function
 End Module

@@ -218,6 +218,8 @@ New Byte(128) {}, tproc)
     Public Function GetFile(ByVal Filename As String) As String
         'Strip off just the filename without path information
         If Filename.Length = 0 Then Return ""
+        ' Paths listed by the file system here may use "/" between folders.
+        Filename = Filename.Replace("/", "\")
         If (InStr(Filename, "\") = 0) Then
             Return Filename
         Else
