@@ -351,8 +351,9 @@ New Byte(128) {}, tproc)
             If caneval = 1 Then
                 Try
                     ' Since the list was cleared, i is also the index of the item just added. If
-                    ' SelectCol is out of range, matching stops for the rest of the list.
-                    If SelectText = tlistview.Items(i).SubItems(SelectCol).Text Then
+                    ' SelectCol is out of range, matching stops for the rest of the list. Paths
+                    ' listed by the file system here may use "/" where the code built "\".
+                    If SamePath(SelectText) = SamePath(tlistview.Items(i).SubItems(SelectCol).Text) Then
                         ci = i
                     End If
                 Catch
@@ -368,6 +369,10 @@ New Byte(128) {}, tproc)
             arrItems.Clear()
             Return -1
         End If
+    End Function
+
+    Private Function SamePath(ByVal text As String) As String
+        Return text.Replace("/", "\").Replace("\\", "\")
     End Function
 
     ''' <summary>
