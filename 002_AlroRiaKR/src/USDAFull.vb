@@ -126,6 +126,7 @@ Public Class USDAFull : Inherits Panel
         USDARecords.HeaderStyle = ColumnHeaderStyle.None
 
         USDARecords.FullRowSelect = True
+        USDARecords.MultiSelect = False
         Dim i As Object
         Dim myit As ListViewItem
         For i = 1 To 7
@@ -288,7 +289,7 @@ Public Class USDAFull : Inherits Panel
             uz = up : dz = down : zc = cent
             If targstr.ToUpper > Mid(tdesc, 1, Len(targstr)).ToUpper Then
                 down = cent
-                cent = CLng(((up - down) / 2) + down)
+                cent = down + (up - down + 1) \ 2
             Else
                 up = cent
                 ' Moving down subtracts one more than the midpoint; with up 10713 and down 1, cent

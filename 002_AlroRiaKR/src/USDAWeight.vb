@@ -170,6 +170,7 @@ Public Class USDAWeight
         USDARecords.View = View.Details
         USDARecords.HeaderStyle = ColumnHeaderStyle.None
         USDARecords.FullRowSelect = True
+        USDARecords.MultiSelect = False
         Dim lx As Integer
         For lx = 1 To 7
             usdarecordsx(lx) = 0
@@ -334,7 +335,7 @@ Public Class USDAWeight
             mybrack = tb
             If targstr.ToUpper > Mid(tstr, 1, Len(targstr)).ToUpper Then
                 tull = tb
-                tb = ((tuu - tull) / 2) + tull
+                tb = tull + (tuu - tull + 1) \ 2
             Else
                 tuu = tb
                 tb = tuu - ((tuu - tull) / 2) - 1

@@ -30,12 +30,16 @@ Public Module Program
         Next
     End Sub
 
+    Private current As MainForm
+
     Public Function Start() As MainForm
+        If current IsNot Nothing AndAlso Not current.IsDisposed Then Quit(current)
         Messages.Clear()
         Answerer.Start()
         Dim main As New MainForm()
         main.Show()
         Application.DoEvents()
+        current = main
         Return main
     End Function
 
@@ -45,6 +49,12 @@ Public Module Program
         Application.DoEvents()
         Answers.Clear()
         Dialogs.Clear()
+        ' The USDA views keep their tables open for the life of the program; they are closed
+        ' here, so the next start in this process can open them again.
+        For Each view As Control In {main.USDAFl, main.USDAWt}
+            Dim reader = CType(view.GetType().GetField("brUSDA", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(view), BinaryReader)
+            If reader IsNot Nothing Then reader.Close()
+        Next
     End Sub
 
     ''' <summary>Types text into SolveVex's input box and presses Finish, or Cancel for Nothing.</summary>
