@@ -101,6 +101,17 @@ Public Module Program
         c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(c, {args})
     End Sub
 
+    ''' <summary>Closes a shown pop-up menu as a tap outside it does.</summary>
+    Public Sub CloseMenuSoon(menu As Menu)
+        Dim closer As New Timer With {.Interval = 50}
+        AddHandler closer.Tick, Sub()
+                                    closer.Stop()
+                                    Dim tracker = GetType(Menu).GetField("tracker", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(menu)
+                                    tracker.GetType().GetMethod("Deactivate", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(tracker, Nothing)
+                                End Sub
+        closer.Start()
+    End Sub
+
     ''' <summary>Selects one row alone, as a tap on the list does.</summary>
     Public Sub Pick(list As ListView, item As ListViewItem)
         For Each it As ListViewItem In list.Items
