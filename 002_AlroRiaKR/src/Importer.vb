@@ -120,13 +120,13 @@ Public Class Importer
         CrbLabel.Left = 129
         FibLabel.Left = 159
         ProLabel.Left = 189
-        CalLabel.Height = 12
-        FatLabel.Height = 12
-        ChoLabel.Height = 12
-        SodLabel.Height = 12
-        CrbLabel.Height = 12
-        FibLabel.Height = 12
-        ProLabel.Height = 12
+        CalLabel.Height = 14
+        FatLabel.Height = 14
+        ChoLabel.Height = 14
+        SodLabel.Height = 14
+        CrbLabel.Height = 14
+        FibLabel.Height = 14
+        ProLabel.Height = 14
         CalLabel.Width = 24
         ProLabel.Width = 24
         FatLabel.Width = 24
@@ -179,13 +179,13 @@ Public Class Importer
         PullCrb.Left = 129
         PullFib.Left = 159
         PullPro.Left = 189
-        PullCal.Height = 12
-        PullPro.Height = 12
-        PullFat.Height = 12
-        PullCrb.Height = 12
-        PullFib.Height = 12
-        PullSod.Height = 12
-        PullCho.Height = 12
+        PullCal.Height = 14
+        PullPro.Height = 14
+        PullFat.Height = 14
+        PullCrb.Height = 14
+        PullFib.Height = 14
+        PullSod.Height = 14
+        PullCho.Height = 14
         PullCal.Width = 30
         PullPro.Width = 30
         PullFat.Width = 30
@@ -294,7 +294,7 @@ Public Class Importer
         finport = port 'Final port contains the portion of the string before the text sububstitution
         tFloat = 0.0#
         ' A portion with no leading number leaves tFloat at 0, so the scaled amount shown is zero.
-        If finport.Length > 0 Then
+        If Len(finport) > 0 Then
             items = finport.Split(" ")
             For idx = 0 To items.GetUpperBound(0)
                 ' Any mtype other than 1 divides, unlike safemult, which divides only on 0.
