@@ -11,12 +11,11 @@ Public Class SetTargets
     End Sub
 
     ''' <summary>
-    ''' Load overrides the designer's size and location with a smaller window placed at (6, 50),
-    ''' then builds the buttons and the two columns of input boxes in code.
+    ''' Load places the window at (6, 50), keeping the designer's size so the buttons at the
+    ''' bottom show, then builds the buttons and the two columns of input boxes in code.
     ''' </summary>
     Private Sub SetTargets_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Location = New Point(6, 50)
-        Me.Size = New Size(228, 182)
         ' This repeats the designer's background colour.
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(99, Byte), Integer), CType(CType(251, Byte), Integer), CType(CType(99, Byte), Integer))
         ' The buttons take Me.BackColor as an argument, so the colour must be set on the line

@@ -46,7 +46,7 @@ Module Module1
         End Try
     End Sub
 
-    Public Class ProcessInfo
+    <StructLayout(LayoutKind.Sequential)> Public Class ProcessInfo
         Public Process As Integer
         Public Thread As Integer
         Public ProcessID As Integer
