@@ -33,7 +33,7 @@ Public Module Program
     Private current As MainForm
 
     Public Function Start() As MainForm
-        If current IsNot Nothing AndAlso Not current.IsDisposed Then Quit(current)
+        If current IsNot Nothing Then Quit(current)
         Messages.Clear()
         Answerer.Start()
         Dim main As New MainForm()
@@ -44,7 +44,7 @@ Public Module Program
     End Function
 
     Public Sub Quit(main As MainForm)
-        main.Close()
+        If Not main.IsDisposed Then main.Close()
         main.Dispose()
         Application.DoEvents()
         Answers.Clear()

@@ -224,5 +224,6 @@ Public Class ProgramTests
         main.MIUnload.PerformClick()
         Application.DoEvents()
         Assert.True(main.IsDisposed Or Not main.Visible)
+        Quit(main)
     End Sub
 End Class
