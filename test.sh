@@ -8,7 +8,7 @@ dotnet build AlroRia.slnx -nologo -v quiet
 packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
 runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 run="mono $runner tests/SolveVex.Tests/bin/Debug/net48/SolveVex.Tests.dll tests/AlroRiaKR.Tests/bin/Debug/net48/AlroRiaKR.Tests.dll -noshadow"
-export MONO_IOMAP=all
+export MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
 if [ -z "$DISPLAY" ]; then run="xvfb-run -a -s '-screen 0 640x480x24' $run"; fi
 status=0
 sh -c "$run" > test-output.log 2>&1 || status=$?
