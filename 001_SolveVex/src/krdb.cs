@@ -206,7 +206,7 @@ namespace SolveVex
             switch (FieldType[Index])
             {
                 case 1:
-                    CurRecordStrings[Index] = Value.ToString();
+                    SetStrField(Index, Value.ToString());
                     break;
                 case 2:
                     CurRecordIntegers[Index] = Value;
@@ -227,7 +227,7 @@ namespace SolveVex
             switch (FieldType[Index])
             {
                 case 1:
-                    CurRecordStrings[Index] = Value.ToString();
+                    SetStrField(Index, Value.ToString());
                     break;
                 case 2:
                     // Convert.ToInt32 rounds to the nearest integer with ties to even, so 2.5
@@ -308,7 +308,7 @@ namespace SolveVex
             switch (FieldType[Index])
             {
                 case 1:
-                    CurRecordStrings[Index] = Value.ToString();
+                    SetStrField(Index, Value.ToString());
                     break;
                 case 2:
                     CurRecordIntegers[Index] = Value;
@@ -326,7 +326,7 @@ namespace SolveVex
             switch (FieldType[Index])
             {
                 case 1:
-                    return Convert.ToInt32(CurRecordStrings[Index]);
+                    return Convert.ToSingle(CurRecordStrings[Index]);
                 case 2:
                     return Convert.ToSingle(CurRecordIntegers[Index]);
                 case 3:
@@ -343,7 +343,7 @@ namespace SolveVex
             switch (FieldType[Index])
             {
                 case 1:
-                    CurRecordStrings[Index] = Value.ToString();
+                    SetStrField(Index, Value.ToString());
                     break;
                 case 2:
                     CurRecordIntegers[Index] = Convert.ToInt32(Value);
@@ -378,12 +378,13 @@ namespace SolveVex
                     break;
                 }
             }
+            // With no free slot the record goes after the last whole one, which is never inside
+            // the slots that DBOffset reserves.
             if (k1 == 0)
             {
-                RecordWrite.BaseStream.Seek(0, SeekOrigin.End);
-
+                k1 = RecordCount() + 1;
+                RecordWrite.BaseStream.Seek(RecordLen * k1 - RecordLen + DBOffset, SeekOrigin.Begin);
                 RecordWrite.Write(l);
-                k1 = RecordCount();
             }
 
             for (k = 0; k <= FieldIndex - 1; k++)
@@ -418,8 +419,9 @@ namespace SolveVex
 
             if (FileOpen == 0) return;
 
-            // Always appends, never reusing deleted slots, and returns no record number.
-            RecordWrite.BaseStream.Seek(0, SeekOrigin.End);
+            // Always appends after the last whole record, never reusing deleted slots, and returns
+            // no record number.
+            RecordWrite.BaseStream.Seek(RecordLen * RecordCount() + DBOffset, SeekOrigin.Begin);
             RecordWrite.Write(l);
             for (k = 0; k <= FieldIndex - 1; k++)
             {

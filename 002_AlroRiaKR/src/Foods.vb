@@ -639,7 +639,7 @@ Public Class Foods
             DB.AddStringField(60)
             DB.AddStringField(40)
             DB.AddSingleField(7)
-            DB.SetDBOffsettoRecordLen(11)
+            DB.SetDBOffsettoRecordLen(1)
             ea = DB.OpenDatabase(curcatfile, FileMode.OpenOrCreate)
             If ea = False Then
                 bad.Play()

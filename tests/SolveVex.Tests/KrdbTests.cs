@@ -64,6 +64,7 @@ public class KrdbTests
         Assert.Equal(3, db.RecordCount());
         db.AddCurrentRecordToEnd();
         Assert.Equal(4, db.RecordCount());
+        Assert.Equal(5, db.AddCurrentRecord());
         db.ReadRecord(2);
         Assert.Equal("new", db.StrField(0));
         db.CloseDatabase();
@@ -87,6 +88,46 @@ public class KrdbTests
         Assert.Equal("header", db.StrField(0));
         db.ReadRecord(1);
         Assert.Equal("first", db.StrField(0));
+        db.CloseDatabase();
+
+        // Added to a new file, a record still goes after the reserved slots.
+        db = Open(path, FileMode.Create, 2);
+        db.SetStrField(0, "added");
+        Assert.Equal(1, db.AddCurrentRecord());
+        Assert.Equal(60, new FileInfo(path).Length);
+        db.CloseDatabase();
+        db = Open(path, FileMode.Create, 2);
+        db.SetStrField(0, "appended");
+        db.AddCurrentRecordToEnd();
+        db.ReadRecord(1);
+        Assert.Equal("appended", db.StrField(0));
+        db.CloseDatabase();
+        File.Delete(path);
+    }
+
+    [Fact]
+    public void NumbersInATextFieldAreCutToItAndReadBack()
+    {
+        string path = Path.GetTempFileName();
+        KRDB db = new KRDB();
+        db.AddStringField(4);
+        db.AddIntegerField();
+        Assert.Equal(1, db.OpenDatabase(path, FileMode.Create));
+        db.SetSngField(0, 1.25f);
+        Assert.Equal(1.25f, db.SngField(0));
+        db.SetSngField(0, 1.23456f);
+        db.SetIntField(1, 7);
+        db.WriteCurrentRecord(1);
+        db.SetIntField(0, 123456);
+        db.SetIntField(1, 8);
+        db.WriteCurrentRecord(2);
+        Assert.Equal(20, new FileInfo(path).Length);
+        db.ReadRecord(1);
+        Assert.Equal("1.23", db.StrField(0));
+        Assert.Equal(7, db.IntField(1));
+        db.ReadRecord(2);
+        Assert.Equal("1234", db.StrField(0));
+        Assert.Equal(8, db.IntField(1));
         db.CloseDatabase();
         File.Delete(path);
     }
