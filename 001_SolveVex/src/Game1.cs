@@ -713,7 +713,7 @@ namespace SolveVex {
 		int mousex;
 		int mousey;
 
-		int tmode=0;
+		int tmode=1;
 		System.Drawing.Color LBorder;
 		System.Drawing.Color	DBorder;
 		System.Drawing.Color	BColor;
@@ -746,7 +746,8 @@ namespace SolveVex {
 			this.BDBorder=System.Drawing.Color.SteelBlue;
 			this.BLBorder=System.Drawing.Color.AliceBlue;
 
-			tmode=0;
+			// The key starts labelled "X", which goes with mode 1.
+			tmode=1;
 
 
 		}

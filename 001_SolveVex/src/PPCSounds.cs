@@ -29,9 +29,17 @@ namespace SolveVex
 		const uint SND_RESOURCE     =0x00040004 /*SND is a resource name*/;
 
 		private byte[] tbuffer;
+		private System.Runtime.InteropServices.GCHandle pinned;
 		public PPCSounds(string wav)
 		{
 			LoadResource(wav);
+			// Asynchronous playback reads the buffer after PlaySound returns, so the buffer stays
+			// pinned for the life of the sound.
+			pinned=System.Runtime.InteropServices.GCHandle.Alloc(tbuffer,System.Runtime.InteropServices.GCHandleType.Pinned);
+		}
+		~PPCSounds()
+		{
+			pinned.Free();
 		}
 		private void LoadResource(string wav)
 		{
@@ -46,6 +54,7 @@ namespace SolveVex
 			}
 			tbuffer=new byte[rs.Length];
 			rs.Read(tbuffer,0,(int)rs.Length);
+			rs.Close();
 		}
 		public void Play()
 		{
@@ -56,7 +65,7 @@ namespace SolveVex
 			}
 			// SND_MEMORY treats the buffer as a complete WAV image. SND_ASYNC returns without
 			// waiting for playback to finish.
-			PlaySound(tbuffer,IntPtr.Zero,SND_ASYNC | SND_MEMORY);
+			PlaySound(pinned.AddrOfPinnedObject(),IntPtr.Zero,SND_ASYNC | SND_MEMORY);
 		}
 
 	}

@@ -94,8 +94,8 @@ namespace SolveVex
 		private ActionChangeEventHandler ActionChangeEvent;
 		private SelectionChangeEventHandler SelectionChangeEvent;
 		/// <summary>
-		/// This is -2 before any tap and -1 after a tap below the last row. Any negative value
-		/// means no selection: SelectedRecordItem returns "" and Remove does nothing.
+		/// This is -2 before any tap and -1 after a tap below the last row or a delete. Any
+		/// negative value means no selection: SelectedRecordItem returns "" and Remove does nothing.
 		/// </summary>
 		private int LastSelected=-2;
 		public struct ShopItems:IComparable
@@ -241,7 +241,7 @@ namespace SolveVex
 			this.DarkPen.Dispose();
 			this.SliderBrush.Dispose();
 			this.SliderPen.Dispose();
-			this.SliderBrush.Dispose();
+			this.SliderBG.Dispose();
 			this.BackBrush.Dispose();
 			this.CheckBrushNo.Dispose();
 			this.CheckBrushYes.Dispose();
@@ -366,7 +366,7 @@ namespace SolveVex
 			CharHeight=12;
 			MaxDisplay=(Height-1)/CharHeight;
 			MaxOffset=Records-MaxDisplay;
-			if(MaxOffset<0)
+			if(MaxOffset<=0)
 			{
 				MaxOffset=0;
 				MaxDragUnits=0;
@@ -427,11 +427,19 @@ namespace SolveVex
 			}
 			IComparer mycomparer=new myNormalClass();
 			Array.Sort(sItems,0,Records,mycomparer);
+			// The selection follows its item to its new index.
+			for(int i=0;i<Records;i++)
+			{
+				if(sItems[i].Selected==1)
+				{
+					LastSelected=i;
+				}
+			}
 		}
 
 		/// <summary>
 		/// The count comes from the store, not from memory. Items are written in their current
-		/// array order to records 1 up to that count.
+		/// array order to records 1 up to that count, and each keeps its new record number.
 		/// </summary>
 		public void Save()
 		{
@@ -449,6 +457,7 @@ namespace SolveVex
 				kdb.SetStrField(0,this.sItems[i].ItemName);
 				kdb.SetIntField(1,this.sItems[i].Status);
 				kdb.WriteCurrentRecord(i+1);
+				this.sItems[i].Record=i+1;
 			}
 			kdb.CloseDatabase();
 		}
@@ -522,7 +531,7 @@ namespace SolveVex
 			set
 			{
 				base.BackColor=value;
-				this.BackBrush=new SolidBrush(this.BackColor);
+				this.BackBrush.Color=this.BackColor;
 			}
 		}
 		public override System.Drawing.Color ForeColor
@@ -530,7 +539,7 @@ namespace SolveVex
 			set
 			{
 				base.ForeColor=value;
-				this.ForeBrush=new SolidBrush(this.ForeColor);
+				this.ForeBrush.Color=this.ForeColor;
 			}
 		}
 		public System.Drawing.Color CheckColorYes
@@ -562,6 +571,10 @@ namespace SolveVex
 		/// </summary>
 		public void DeleteRecord(int tRecord)
 		{
+			if(tRecord<0)
+			{
+				return;
+			}
 			sItems[tRecord].Status=10;
 			KRDB kdb=new KRDB();
 			kdb.AddStringField(50);
@@ -583,6 +596,8 @@ namespace SolveVex
 				}
 			}
 			kdb.CloseDatabase();
+			// The reload clears every selection, so none is left to remove.
+			LastSelected=-1;
 			ReadList();
 			UpdatedataAll();
 		}
@@ -805,7 +820,7 @@ namespace SolveVex
 			}
 			// The thumb hit zone spans 13 pixels, 12 to 24 below its top offset, covering the
 			// drawn thumb and its border.
-			if((e.X>(Width-12)) && e.X<Width && (e.Y>=Convert.ToInt32(OffSet*MaxDragUnits+12)) && (e.Y<=Convert.ToInt32(OffSet*MaxDragUnits+24)))
+			if(MaxOffset>0 && (e.X>(Width-12)) && e.X<Width && (e.Y>=Convert.ToInt32(OffSet*MaxDragUnits+12)) && (e.Y<=Convert.ToInt32(OffSet*MaxDragUnits+24)))
 			{
 				DragDown=1;
 				DragStart=e.Y;
@@ -898,9 +913,9 @@ namespace SolveVex
 						}
 					}
 					Application.DoEvents();
-				}while((DownArrowDown+UpArrowDown)!=0);
-				// The arrow flags were cleared before the delay ended. OnMouseUp has already
-				// redrawn.
+				}while((DownArrowDown+UpArrowDown+BigUpDown+BigDownDown)!=0);
+				// The arrow and paging flags were cleared before the delay ended. OnMouseUp has
+				// already redrawn.
 				if(timedout==0)
 				{
 					return;

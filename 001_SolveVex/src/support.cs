@@ -28,6 +28,9 @@ namespace SolveVex
             IntPtr pProcessAttributes, IntPtr pThreadAttributes,int bInheritsHandle, 
             int dwCreationFlags, IntPtr pEnvironment, IntPtr pCurrentDir, byte[] bArray, ProcessInfo oProc);
 
+        [DllImport("coredll.Dll", EntryPoint = "CloseHandle")]
+        static extern private int CloseHandle(int hObject);
+
         [Flags]
         public enum SoundFlags : int
         {
@@ -49,7 +52,7 @@ namespace SolveVex
  
         /// <summary>
         /// Launches the browser with tpath as its command line. The CreateProcess result is not
-        /// checked.
+        /// checked, and the process and thread handles it gives are closed.
         /// </summary>
         public static void runie(string tpath)
         {
@@ -71,6 +74,8 @@ namespace SolveVex
 
             erc = CreateProcess(FilePath, strCmdLine, pProcessAttributes, pThreadAttributes,
             bInheritsHandle, dwCreationFlags, pEnvironment, pCurrentDir, arry, oProc);
+            CloseHandle(oProc.Process);
+            CloseHandle(oProc.Thread);
 
 
 

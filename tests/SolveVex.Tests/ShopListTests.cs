@@ -11,10 +11,13 @@ public class ShopListTests
     {
         public void Tap(int x, int row)
         {
-            MouseEventArgs e = new MouseEventArgs(MouseButtons.Left, 1, x, row * 12 + 6, 0);
-            OnMouseDown(e);
-            OnMouseUp(e);
+            Press(x, row * 12 + 6);
+            Release(x, row * 12 + 6);
         }
+
+        public void Press(int x, int y) { OnMouseDown(new MouseEventArgs(MouseButtons.Left, 1, x, y, 0)); }
+        public void Drag(int x, int y) { OnMouseMove(new MouseEventArgs(MouseButtons.Left, 1, x, y, 0)); }
+        public void Release(int x, int y) { OnMouseUp(new MouseEventArgs(MouseButtons.Left, 1, x, y, 0)); }
     }
 
     static PenList NewList()
@@ -45,6 +48,42 @@ public class ShopListTests
 
         list.FileName = "TestList";
         Assert.Equal(new[] { "Bread", "Eggs", "Milk", "Apples*" }, Names(list));
+    }
+
+    [Fact]
+    public void SavingInSortedOrderKeepsLaterUpdatesOnTheirOwnItems()
+    {
+        PenList list = NewList();
+        foreach (string name in new[] { "Milk", "Bread", "Eggs" }) list.AddRecord(name);
+        list.Save();
+        list.Tap(5, 0);
+        list.FileName = "TestList";
+        Assert.Equal(new[] { "Eggs", "Milk", "Bread*" }, Names(list));
+    }
+
+    [Fact]
+    public void RemoveTakesTheHighlightedItemOnlyOnce()
+    {
+        PenList list = NewList();
+        foreach (string name in new[] { "A", "B", "C" }) list.AddRecord(name);
+        list.Tap(50, 2);
+        list.Tap(5, 0);
+        Assert.Equal(new[] { "B", "C", "A*" }, Names(list));
+        list.DeleteRecord(list.SelectedRecord);
+        Assert.Equal(new[] { "B", "A*" }, Names(list));
+        list.DeleteRecord(list.SelectedRecord);
+        Assert.Equal(new[] { "B", "A*" }, Names(list));
+    }
+
+    [Fact]
+    public void APressOnTheRightEdgeOfAListWithNoScrollBarDoesNothing()
+    {
+        PenList list = NewList();
+        for (int i = 0; i < 8; i++) list.AddRecord("item " + i);
+        list.Press(list.Width - 6, 15);
+        list.Drag(list.Width - 6, 40);
+        list.Release(list.Width - 6, 40);
+        Assert.Equal(8, list.RecordCount);
     }
 
     [Fact]

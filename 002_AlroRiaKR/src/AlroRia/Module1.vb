@@ -59,6 +59,7 @@ ByVal pProcessAttributes As IntPtr, ByVal pThreadAttributes As _
 IntPtr, ByVal bInheritsHandle As Integer, ByVal dwCreationFlags As _
 Integer, ByVal pEnvironment As IntPtr, ByVal pCurrentDir As IntPtr, _
 ByVal bArray() As Byte, ByVal oProc As ProcessInfo) As Integer
+    Private Declare Function CloseHandle Lib "coredll.Dll" (ByVal hObject As Integer) As Integer
     ''' <summary>
     ''' Picks the precision by size. Values below 0.001, negatives included, show "0". 0.456 gives
     ''' ".46" with no leading zero, 3.14 gives "3.1", and values from 10 up get no decimals.
@@ -181,18 +182,22 @@ ByVal bArray() As Byte, ByVal oProc As ProcessInfo) As Integer
         sadb.CloseDatabase()
     End Sub
     ''' <summary>
-    ''' The path is handed to iexplore.exe as its command line. The return value and the process
-    ''' info are not checked.
+    ''' The path is handed to iexplore.exe as its command line. The return value is not checked,
+    ''' and the process and thread handles in the process info are closed.
     ''' </summary>
     Public Sub runie(ByVal tpath As String)
         Dim tproc As New ProcessInfo
         CreateProcess("iexplore.exe", tpath, _
 IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, _
 New Byte(128) {}, tproc)
+        CloseHandle(tproc.Process)
+        CloseHandle(tproc.Thread)
     End Sub
     Public Sub runprog(ByVal tfile As String, ByVal targ As String)
         Dim tproc As New ProcessInfo
         CreateProcess(tfile, targ, IntPtr.Zero, IntPtr.Zero, 0, 0, IntPtr.Zero, IntPtr.Zero, New Byte(128) {}, tproc)
+        CloseHandle(tproc.Process)
+        CloseHandle(tproc.Thread)
     End Sub
 
     ''' <summary>
