@@ -36,9 +36,9 @@ Public Class CategoryEdit
 
         MainLabel = New Label
         MainLabel.Top = 8
-        MainLabel.Left = 10
+        MainLabel.Left = 0
         MainLabel.Height = 16
-        MainLabel.Width = 104
+        MainLabel.Width = 120
         MainLabel.Font = New Font("Tahoma", 9, FontStyle.Bold)
         MainLabel.TextAlign = ContentAlignment.TopCenter
         MainLabel.Text = "Edit Category"
@@ -146,8 +146,8 @@ Public Class CategoryEdit
             tstr = tdats
             If (Asc(tstr) >= 41) And (Asc(tstr) <= 122) Then
                 tdats = tstr.ToUpper
-                rstr = tdats
             End If
+            rstr = tdats
         Else
             rstr = tdats
         End If

@@ -12,7 +12,6 @@ Public Class charts
         Me.Size = New Size(95, 45)
 
         Me.BackColor = Color.FromArgb(255, 251, 198)
-        tg = Me.CreateGraphics
         fnt = New Font("Arial", 5, FontStyle.Regular)
         fntb = New Font("Arial", 5, FontStyle.Bold)
 
@@ -37,6 +36,8 @@ Public Class charts
 
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        ' Each paint draws on its own surface, which DrawChart uses through tg.
+        tg = e.Graphics
         penRect.Color = Color.AliceBlue
         tg.DrawLine(penRect, 1, Me.Height - 2, 1, 1)
         tg.DrawLine(penRect, 1, 1, Me.Width - 2, 1)

@@ -68,6 +68,7 @@ Public Class ClickBox
         RaiseEvent ValueChange(mValue)
 
         updatedata()
+        MyBase.OnMouseDown(e)
 
     End Sub
 
@@ -84,7 +85,7 @@ Public Class ClickBox
             ' Centres the caption. For a 100-pixel box and 40-pixel text, x is 50 - 20 = 30.
             tg.DrawString(mText + " " + mText1, Font, BlackBrush, (Me.Width / 2) - (tf.Width / 2), 1)
         Else
-            tf = tg.MeasureString(mText + " " + mText2, fntb)
+            tf = tg.MeasureString(mText + " " + mText2, Font)
             tg.DrawString(mText + " " + mText2, Font, BlackBrush, (Me.Width / 2) - (tf.Width / 2), 1)
         End If
 
@@ -120,7 +121,7 @@ Public Class ClickBox
         End Get
         Set(ByVal Value As Integer)
             mValue = Value
-            If mValue > mMaxValue Then mValue = 0
+            If mValue > mMaxValue Then mValue = 1
             updatedata()
 
         End Set

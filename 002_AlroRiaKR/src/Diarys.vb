@@ -636,7 +636,7 @@ Partial Public Class Diarys
             SolveVex.Game.add.Play()
 
             getmealsDB(stime)
-            selectmeal(lrec + 1)
+            selectmeal(lrec)
 
 
         End If
@@ -1021,6 +1021,7 @@ Partial Public Class Diarys
 
         ElseIf cmd = 2 Then
             If EditBox.tFoodData.Desc = "" Or EditBox.tFoodData.Port = "" Then
+                Ld.CloseDatabase()
                 SolveVex.Game.bad.Play()
             Else
                 ' New ingredients belong to the meal currently selected.
@@ -1093,7 +1094,7 @@ Partial Public Class Diarys
                 SolveVex.Game.tick.Play()
                 If Not DiaryDetail.Items(ctrl).SubItems(8).Text = "-" Then
                     ' The previous lastmod is kept in holdmod, and the menu handlers put it back.
-                    holdmod = lastmod
+                    If lastmod <> mymodid Then holdmod = lastmod
                     lastmod = mymodid
                     ' Values are parsed back from the displayed text, so they carry the display's
                     ' precision, not the stored one.
@@ -1184,6 +1185,7 @@ Partial Public Class Diarys
 
             If Ld.OpenDatabase(SolveVex.Support.apppath() & "Diarys\" & DayFile, FileMode.Open) = 0 Then
                 SolveVex.Game.bad.Play()
+                td.Dispose()
                 Exit Sub
             End If
 

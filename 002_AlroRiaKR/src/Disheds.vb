@@ -27,7 +27,7 @@ Public Class Disheds
 
         DishLabel = New Label
         DishLabel.Location = New Point(4, 15)
-        DishLabel.Size = New Size(32, 15)
+        DishLabel.Size = New Size(120, 15)
         DishLabel.Font = New Font("Tahoma", 8.25, FontStyle.Bold)
         DishLabel.TextAlign = ContentAlignment.TopLeft
         DishLabel.Text = "Dish Description"

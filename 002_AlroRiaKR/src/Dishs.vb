@@ -461,7 +461,10 @@ Public Class Dishs
         End If
     End Function
 
-    Sub CreateNewDish(ByVal tpath As String, ByVal tDes As String, ByVal tport As String, ByVal tservings As Single, ByVal tnotes As String)
+    ''' <summary>
+    ''' tpath is ByRef so the caller receives the name actually created.
+    ''' </summary>
+    Sub CreateNewDish(ByRef tpath As String, ByVal tDes As String, ByVal tport As String, ByVal tservings As Single, ByVal tnotes As String)
         Dim cnt As Integer = 0
         Dim DB As New KRDB
         DB.AddStringField(60)
@@ -486,30 +489,29 @@ Public Class Dishs
             If DB.OpenDatabase(tpath, FileMode.Create) = 0 Then
                 Exit Sub
             End If
-        Else
-            DB.SetField(0, tDes)
-            DB.SetField(1, tport)
-            DB.SetSngField(2, tservings)
-            DB.OffsetWriteCurrentRecord(1)
-            Dim mx, z, sp, ep, tlen As Integer
-
-            mx = tnotes.Length
-            ' Notes go into offset records 2 to 11, 60 characters each, so at most 600 characters
-            ' are stored. For z = 3, sp = 120 and ep = 61, giving Mid(tnotes, 61, 60). A record
-            ' whose start lies past the text is written blank, so empty notes leave all ten blank.
-            For z = 2 To 11
-                tlen = z - 1
-                sp = tlen * 60
-                ep = sp - 59
-                If mx >= ep Then
-                    DB.SetStrField(0, Mid(tnotes, ep, 60))
-                Else
-                    DB.SetStrField(0, "")
-                End If
-                DB.OffsetWriteCurrentRecord(z)
-            Next
-            DB.CloseDatabase()
         End If
+        DB.SetField(0, tDes)
+        DB.SetField(1, tport)
+        DB.SetSngField(2, tservings)
+        DB.OffsetWriteCurrentRecord(1)
+        Dim mx, z, sp, ep, tlen As Integer
+
+        mx = tnotes.Length
+        ' Notes go into offset records 2 to 11, 60 characters each, so at most 600 characters
+        ' are stored. For z = 3, sp = 120 and ep = 61, giving Mid(tnotes, 61, 60). A record
+        ' whose start lies past the text is written blank, so empty notes leave all ten blank.
+        For z = 2 To 11
+            tlen = z - 1
+            sp = tlen * 60
+            ep = sp - 59
+            If mx >= ep Then
+                DB.SetStrField(0, Mid(tnotes, ep, 60))
+            Else
+                DB.SetStrField(0, "")
+            End If
+            DB.OffsetWriteCurrentRecord(z)
+        Next
+        DB.CloseDatabase()
     End Sub
 
     ''' <summary>
@@ -797,8 +799,9 @@ Public Class Dishs
                 ' at -1, which the edit and copy handlers check.
                 If ItemList.Items.Item(a).SubItems.Item(8).Text <> "-" Then
                     ' The active module is saved in holdmod before it is switched to this
-                    ' ingredient slot. The item menu handlers put it back.
-                    holdmod = LastMod
+                    ' ingredient slot, unless it already holds it. The item menu handlers put it
+                    ' back.
+                    If LastMod <> mymodid Then holdmod = LastMod
                     LastMod = mymodid
                     ' These values are parsed back from the displayed text with Val. They hold
                     ' only what cvtdisplay put on screen, not the stored Singles.
@@ -953,6 +956,7 @@ Public Class Dishs
         ' or portion is refused.
         If cmd = 1 Then ' editing existing
             If EditBox.tFoodData.Desc = "" Or EditBox.tFoodData.Port = "" Then
+                DB.CloseDatabase()
                 bad.Play() : ItemList.Focus()
                 Exit Sub
             End If
@@ -974,6 +978,7 @@ Public Class Dishs
             ItemList.Focus()
         ElseIf cmd = 2 Then
             If EditBox.tFoodData.Desc = "" Or EditBox.tFoodData.Port = "" Then
+                DB.CloseDatabase()
                 bad.Play() : ItemList.Focus()
                 Exit Sub
             End If

@@ -287,26 +287,26 @@ Public Class FoodItem
     End Sub
 
     ''' <summary>
-    ''' Writes Desc and Port first to match the positional reading in ImportString. Record, Weight
-    ''' and Refu are not written. The trailing CRLF yields an empty last line, which ImportString
-    ''' ignores because it has no "=".
+    ''' Writes Desc and Port first to match the positional reading in ImportString. Numbers take
+    ''' "." as the decimal point, which Val reads. Record, Weight and Refu are not written. The
+    ''' trailing CRLF yields an empty last line, which ImportString ignores because it has no "=".
     ''' </summary>
     Public Property ProcString() As String
         Get
             Dim buf As String
             buf = Desc & vbCrLf
             buf &= Port & vbCrLf
-            buf &= "Cal=" & Cal.ToString & vbCrLf
-            buf &= "Fat=" & Fat.ToString & vbCrLf
-            buf &= "Cho=" & Cho.ToString & vbCrLf
-            buf &= "Sod=" & Sod.ToString & vbCrLf
-            buf &= "Crb=" & Crb.ToString & vbCrLf
-            buf &= "Fib=" & Fib.ToString & vbCrLf
-            buf &= "Pro=" & Pro.ToString & vbCrLf
-            buf &= "Sug=" & Sug.ToString & vbCrLf
-            buf &= "Sat=" & Sat.ToString & vbCrLf
-            buf &= "Mon=" & Mono.ToString & vbCrLf
-            buf &= "Pol=" & Poly.ToString & vbCrLf
+            buf &= "Cal=" & Cal.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Fat=" & Fat.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Cho=" & Cho.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Sod=" & Sod.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Crb=" & Crb.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Fib=" & Fib.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Pro=" & Pro.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Sug=" & Sug.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Sat=" & Sat.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Mon=" & Mono.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
+            buf &= "Pol=" & Poly.ToString(Globalization.CultureInfo.InvariantCulture) & vbCrLf
             Return buf
         End Get
         Set(ByVal Value As String)

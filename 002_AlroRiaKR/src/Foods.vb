@@ -159,7 +159,7 @@ Public Class Foods
     End Sub
 
     ''' <summary>
-    ''' The file removed is curcatfile, the path stored with the selected row. A failed delete stops
+    ''' Each confirmed row's file, the path stored with that row, is removed. A failed delete stops
     ''' the loop and leaves the list as it is.
     ''' </summary>
     Private Sub CatDeleteMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CatDeleteMenu.Click
@@ -171,11 +171,11 @@ Public Class Foods
                 If answer = MsgBoxResult.Yes Then
                     io = 1
                     Try
-                        File.Delete(curcatfile)
+                        File.Delete(CatList.Items(i).SubItems(2).Text)
                         pin.Play()
                     Catch ex As Exception
                         bad.Play()
-                        MsgBox("Unable to remove category " & curcatname, MsgBoxStyle.OKOnly, "Failure")
+                        MsgBox("Unable to remove category " & CatList.Items(i).Text, MsgBoxStyle.OKOnly, "Failure")
                         CatList.Focus()
                         Exit Sub
                     End Try
@@ -236,13 +236,12 @@ Public Class Foods
             tpath = Support.apppath() & "Foods\Category" & newnum.ToString & ".Cat"
             ea = dB.OpenDatabase(tpath, FileMode.Create)
             If ea = False Then Exit Sub
-        Else
-            dB.SetField(0, tDes)
-
-            dB.SetSngField(2, timage)
-            dB.OffsetWriteCurrentRecord(1)
-            dB.CloseDatabase()
         End If
+        dB.SetField(0, tDes)
+
+        dB.SetSngField(2, timage)
+        dB.OffsetWriteCurrentRecord(1)
+        dB.CloseDatabase()
     End Sub
 
     ''' <summary>
@@ -435,7 +434,12 @@ Public Class Foods
                     io = 1
                     pin.Play()
                     ' Subitem 8 is the IDX column, the file record number.
-                    DeleteItem(CInt(FoodList.Items(i).SubItems(8).Text))
+                    Dim trec As Integer = CInt(FoodList.Items(i).SubItems(8).Text)
+                    DeleteItem(trec)
+                    ' The records after it move down one, so the rows still to come follow them.
+                    For Each it As ListViewItem In FoodList.Items
+                        If CInt(it.SubItems(8).Text) > trec Then it.SubItems(8).Text = Format(CInt(it.SubItems(8).Text) - 1)
+                    Next
                 End If
             End If
         Next
@@ -593,8 +597,9 @@ Public Class Foods
             For A = 0 To .Items.Count - 1
                 If .Items(A).Selected = True Then
                     tick.Play()
-                    ' The previous LastMod is saved before this panel claims it.
-                    holdmod = LastMod
+                    ' The previous LastMod is saved before this panel claims it, unless it
+                    ' already has.
+                    If LastMod <> mymodid Then holdmod = LastMod
                     LastMod = mymodid
                     FoodSel.Desc = .Items(A).Text
                     FoodSel.Port = .Items(A).SubItems(1).Text

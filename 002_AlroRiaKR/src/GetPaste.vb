@@ -20,8 +20,8 @@ Public Class GetPaste
         ImportBox = New Importer
         ImportBox.Location = New Point(5, 28)
         Me.Controls.Add(Me.ImportBox)
-        ' Focus is set only after the importer is added to Controls, so it can take input.
-        ImportBox.PullMult.Focus()
+        ' The form is not shown yet, so the importer's field is made the one to get focus when it is.
+        Me.ActiveControl = ImportBox.PullMult
 
         ' Button arguments after the label and back colour are left, top, width and height; the
         ' help icon at 216,8 with width 12 ends at 228, inside the 232-wide client area.

@@ -90,12 +90,13 @@ Public Class ClipTests
                             Next
                             box.ItemScroll.Value = 1
                             box.PullMult.SelectionStart = 1
+                            values.Add(CStr(box.myKeyPad.MultMode))
                             Raise(box.myKeyPad, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 40, 6, 0))
                             Raise(box.myKeyPad, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 40, 6, 0))
                             values.Add(box.PullCal.Text)
                             Raise(box.myKeyPad, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 6, 6, 0))
                             Raise(box.myKeyPad, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 6, 6, 0))
-                            values.Add(box.MultLabel.Text)
+                            values.Add(box.MultLabel.Text & " " & box.myKeyPad.MultMode)
                             values.Add(box.PullCal.Text)
                             values.Add(box.Desc.Text)
                             Tap(CType(f, GetPaste).cbutton)
@@ -104,7 +105,7 @@ Public Class ClipTests
         main.FoodDB.ClipPasteMenu.PerformClick()
         Assert.Equal({"Clipboard", "USDA Weight", "USDA Full DataBase", "Food Ingredient", "Dish Ingredient", "Dish Serving", "Diary Ingredient", "Diary Meal", "Current Edit"}, names.ToArray())
         ' Egg is 40.5 Cal an ounce: the key 9 multiplies by 19 (the 1 typed first, then 9), then X divides.
-        Assert.Equal({"770", "Divide By", "2.1", ".05 Oz EGG, WHOLE, RAW, FRESH"}, values.ToArray())
+        Assert.Equal({"1", "770", "Divide By 0", "2.1", ".05 Oz EGG, WHOLE, RAW, FRESH"}, values.ToArray())
         Quit(main)
     End Sub
 
@@ -151,6 +152,14 @@ Public Class ClipTests
         Dim back As New FoodItem
         back.ImportString(item.ProcString)
         Assert.Equal(item.ProcString, back.ProcString)
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            back.ImportString(item.ProcString)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(120.5F, back.Cal)
         back.ImportString("Tea" & vbCr & "1 cup" & vbCr & "CAL=2=9" & vbCr & "junk" & vbCr & "mono=4")
         Assert.Equal({"Tea", "1 cup", "2", "4"}, {back.Desc, back.Port, back.Cal.ToString(), back.Mono.ToString()})
     End Sub

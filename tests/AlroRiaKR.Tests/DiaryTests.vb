@@ -125,6 +125,12 @@ Public Class DiaryTests
         Assert.Null(Row("1 cup Oatmeal"))
         Assert.Equal("90", Row("Meal Totals").SubItems(1).Text)
         Assert.Equal(390, diary.DaySel.Cal)
+        ' The chart paints on the surface it is given: 390 of 2400 Cal is a 2-pixel green bar.
+        Dim shot As New Bitmap(diary.chart.Width, diary.chart.Height)
+        Using g = Graphics.FromImage(shot)
+            Raise(diary.chart, "OnPaint", New PaintEventArgs(g, diary.chart.ClientRectangle))
+        End Using
+        Assert.Equal({Color.LawnGreen.ToArgb(), 0}, {shot.GetPixel(8, 40).ToArgb(), shot.GetPixel(8, 38).ToArgb()})
 
         Quit(main)
         main = Start()

@@ -150,6 +150,14 @@ Public Class DishTests
         EditDish("Broth", "cup", "1", "")
         Assert.True(File.Exists(Folder & "Dishes\Soups\Broth1.Dsh"))
         Assert.Equal(2, dish.DishList.Items.Count)
+        Assert.EndsWith("Broth1.Dsh", dish.DishList.SelectedItems(0).SubItems(1).Text)
+
+        ' A dish whose file name cannot be made takes a numbered one.
+        Directory.CreateDirectory(Folder & "Dishes\Soups\Stock.Dsh")
+        dish.AddDishMenu.PerformClick()
+        EditDish("Stock", "cup", "1", "")
+        Assert.Equal({"Stock", "Makes cup Stock" & vbCrLf}, {dish.DishList.SelectedItems(0).Text, dish.Instructions.Text})
+        Assert.EndsWith("Dish1.Dsh", dish.DishList.SelectedItems(0).SubItems(1).Text)
         Quit(main)
     End Sub
 End Class

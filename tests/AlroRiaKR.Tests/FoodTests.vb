@@ -64,6 +64,20 @@ Public Class FoodTests
         foods.CatDeleteMenu.PerformClick()
         Assert.False(File.Exists(Folder & "Foods\Fruit1.Cat"))
         Assert.Equal({"Fresh fruit an"}, foods.CatList.Items.Cast(Of ListViewItem).Select(Function(r) r.Text).ToArray())
+
+        ' A category whose file name cannot be made takes a numbered one.
+        Directory.CreateDirectory(Folder & "Foods\Nuts.Cat")
+        foods.CatAddMenu.PerformClick()
+        SaveCategory("nuts", 2)
+        Assert.Equal("Nuts", foods.CatLabel.Text)
+        Assert.True(File.Exists(Folder & "Foods\Category1.Cat"))
+        For Each r As ListViewItem In foods.CatList.Items
+            r.Selected = True
+        Next
+        Answers.Enqueue("Yes")
+        Answers.Enqueue("Yes")
+        foods.CatDeleteMenu.PerformClick()
+        Assert.Empty(Directory.GetFiles(Folder & "Foods"))
         Quit(main)
     End Sub
 
@@ -98,6 +112,15 @@ Public Class FoodTests
         foods = main.FoodDB
         Assert.Equal("Fruit", foods.CatLabel.Text)
         Assert.Equal({"Banana / 1 large 121 31 3.5", "Cherry / 1 5 1 0"}, Rows())
+
+        foods.AddMenu.PerformClick()
+        SaveFood("Date", "1", "20", "5", "0.6")
+        Pick(foods.FoodList, Row(foods.FoodList, "Banana / 1 large"))
+        Row(foods.FoodList, "Cherry / 1").Selected = True
+        Answers.Enqueue("Yes")
+        Answers.Enqueue("Yes")
+        foods.DeleteMenu.PerformClick()
+        Assert.Equal({"Date / 1 20 5 .6"}, Rows())
         Quit(main)
     End Sub
 End Class

@@ -56,13 +56,14 @@ Public Class ProgramTests
         Dim shown As String() = Nothing
         Dialogs.Enqueue(Sub(f)
                             Dim t = CType(f, SetTargets)
-                            shown = {t.calbox.Text, t.fatbox.Text, t.chobox.Text, t.crbbox.Text, t.fibbox.Text, t.sodbox.Text, t.probox.Text, t.fcalbox.Text, t.fprobox.Text}
+                            shown = {t.calbox.Text, t.fatbox.Text, t.chobox.Text, t.crbbox.Text, t.fibbox.Text, t.sodbox.Text, t.probox.Text, t.fcalbox.Text, t.fprobox.Text,
+                                     t.ClientRectangle.Contains(t.fbutton.Bounds) And t.ClientRectangle.Contains(t.cbutton.Bounds)}
                             t.calbox.Text = "2000"
                             t.fcalbox.Text = "100"
                             Tap(t.fbutton)
                         End Sub)
         main.Settings.PerformClick()
-        Assert.Equal({"2400", "70", "250", "240", "30", "2400", "70", "0", "0"}, shown)
+        Assert.Equal({"2400", "70", "250", "240", "30", "2400", "70", "0", "0", "True"}, shown)
         Dialogs.Enqueue(Sub(f)
                             CType(f, SetTargets).calbox.Text = "1"
                             Tap(CType(f, SetTargets).cbutton)
