@@ -1,11 +1,4 @@
-using System.Drawing.Text;
-using System.Windows.Forms;
-using System.Resources;
 using System.IO;
-using System.Security;
-using System.Security.Cryptography;
-using System.Net.Sockets;
-using System.Security.Permissions;
 
 namespace SolveVex
 {

@@ -1,17 +1,9 @@
 using System;
 using System.Drawing;
-using System.Drawing.Text;
 using System.Collections;
 using System.Windows.Forms;
-using System.Threading;
-using System.Resources;
 using System.IO;
-using System.Security;
-using System.Security.Cryptography;
-using System.Net.Sockets;
 using System.Runtime.InteropServices;
-using System.Security.Permissions;
-using System.Collections.Generic;
 
 
 namespace SolveVex

@@ -2,7 +2,6 @@ namespace SolveVex
 {
     using System;
     using System.IO;
-    using System.Windows.Forms;
     
     /// <summary>
     /// Fixed-length record file. Each record is one status byte (1 live, 0 deleted) followed by the
