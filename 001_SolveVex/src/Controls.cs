@@ -732,8 +732,8 @@ namespace SolveVex {
 			this.Size=new System.Drawing.Size(51,40);
 
 			tg=this.CreateGraphics();
-			fnt=new System.Drawing.Font("Arial",(float)5.00,FontStyle.Regular);
-			fntb=new System.Drawing.Font("Arial",(float)5.00,FontStyle.Bold);
+			fnt=new System.Drawing.Font("Arial",5f,FontStyle.Regular);
+			fntb=new System.Drawing.Font("Arial",5f,FontStyle.Bold);
 			Brush = new System.Drawing.SolidBrush(System.Drawing.Color.Black);
 			penRect = new System.Drawing.Pen(System.Drawing.Color.Black);
 

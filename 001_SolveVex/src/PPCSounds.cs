@@ -45,7 +45,7 @@ namespace SolveVex
 		{
 			// Resource names are prefixed with the assembly name, for example "<assembly
 			// name>.WaveFiles.click.wav".
-			string nms=Assembly.GetExecutingAssembly().GetName().Name.ToString();
+			string nms=Assembly.GetExecutingAssembly().GetName().Name;
 			Stream rs=Assembly.GetExecutingAssembly().GetManifestResourceStream(nms+"."+wav);
 			// A missing resource leaves tbuffer null.
 			if(rs==null)

@@ -140,8 +140,7 @@ namespace SolveVex
 					trem="A";
 				}
 				tx=trem+((ShopItems)obj).ItemName;
-				int result=string.Compare(ty,tx);
-				return result;
+				return string.Compare(ty,tx);
 			}
 		}
 		/// <summary>
@@ -508,13 +507,12 @@ namespace SolveVex
 				ReadList();
 			}
 		}
-		public ShopItems[] tsItems=null;
 		/// <summary>
 		/// newSize must be at least sItems.Length, or Array.Copy throws.
 		/// </summary>
 		private void ResizeItems(int newSize)
 		{
-			tsItems=new ShopItems[newSize];
+			ShopItems[] tsItems=new ShopItems[newSize];
 			Array.Copy(sItems,0,tsItems,0,sItems.Length);
 			sItems=tsItems;
 		}
@@ -887,7 +885,7 @@ namespace SolveVex
 				timedout=0;
 				do
 				{
-					delta=Environment.TickCount-startTicks;;
+					delta=Environment.TickCount-startTicks;
 					if(count==1)
 					{
 						if(delta<0 || delta>500)

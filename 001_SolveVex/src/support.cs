@@ -58,7 +58,6 @@ namespace SolveVex
 
             ProcessInfo oProc = new ProcessInfo();
             string FilePath = "iexplore.exe";
-            string strCmdLine = tpath;
             IntPtr pProcessAttributes  = IntPtr.Zero;
             IntPtr pThreadAttributes = IntPtr.Zero;
             int bInheritsHandle = 0;
@@ -68,10 +67,7 @@ namespace SolveVex
 
             byte[] arry = {128};
 
-
-            int    erc;
-
-            erc = CreateProcess(FilePath, strCmdLine, pProcessAttributes, pThreadAttributes,
+            CreateProcess(FilePath, tpath, pProcessAttributes, pThreadAttributes,
             bInheritsHandle, dwCreationFlags, pEnvironment, pCurrentDir, arry, oProc);
             CloseHandle(oProc.Process);
             CloseHandle(oProc.Thread);
@@ -216,8 +212,8 @@ namespace SolveVex
         /// </summary>
         public static Bitmap GetResourceBitmap(string tfile)
         {
-            string ns1 = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name.ToString();
-            Stream st = (Stream)System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(ns1 + "." + tfile);
+            string ns1 = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name;
+            Stream st = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(ns1 + "." + tfile);
             try
             {
                 return new Bitmap(st);
