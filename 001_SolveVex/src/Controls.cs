@@ -865,7 +865,7 @@ namespace SolveVex {
 			this.tg.DrawLine(this.penRect,this.Width-2,this.Height-2,1,this.Height-2);
 
 
-			for (int i=0;i<=11;i++) {
+			for (int i=0;i<=this.xpos.Length-1;i++) {
 
 				this.Brush.Color=this.BUPColor;
 				// Each key is filled, outlined in the light colour, and then the bottom and right

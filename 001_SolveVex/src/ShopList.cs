@@ -202,7 +202,7 @@ namespace SolveVex
 			this.targrect.Height=8;
 			// Pure white is made transparent, so the check bitmap's white pixels let the ring
 			// drawn beneath show through.
-			this.ia.SetColorKey(System.Drawing.Color.FromArgb(255,255,255),System.Drawing.Color.FromArgb(255,255,255));
+			this.ia.SetColorKey(System.Drawing.Color.White,System.Drawing.Color.White);
 			// The timer starts on pen-down and stops on pen-up. If it fires, the pen has been held
 			// for 500 ms and the context menu opens.
 			tmr = new System.Windows.Forms.Timer();
