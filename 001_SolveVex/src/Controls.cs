@@ -782,7 +782,7 @@ namespace SolveVex {
 
 		}
 
-		public System.Drawing.Color buttonDownColor {
+		public System.Drawing.Color ButtonDownColor {
 			
 			set {
 				this.BDNColor=value;

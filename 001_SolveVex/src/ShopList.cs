@@ -150,7 +150,7 @@ namespace SolveVex
 		/// <summary>
 		/// Case-insensitive comparison with the arguments swapped, giving descending order.
 		/// </summary>
-		public class myReverserClass:IComparer
+		public class DescendingComparer:IComparer
 		{
 			int IComparer.Compare(Object x, Object y)
 			{
@@ -161,7 +161,7 @@ namespace SolveVex
 		/// CaseInsensitiveComparer falls back to IComparable for non-strings, so ShopItems are
 		/// ordered by their CompareTo.
 		/// </summary>
-		public class myNormalClass:IComparer
+		public class AscendingComparer:IComparer
 		{
 			int IComparer.Compare(Object x, Object y)
 			{
@@ -220,7 +220,7 @@ namespace SolveVex
 			ClearMenu.Click+=new EventHandler(ClearMenu_Click);
 			this.FormLoading=1;
 		}
-		private void MiniList_Load(object sender, System.EventArgs e)
+		private void ShopList_Load(object sender, System.EventArgs e)
 		{
 			this.FormLoading=2;
 		}
@@ -416,8 +416,8 @@ namespace SolveVex
 			{
 				return;
 			}
-			IComparer mycomparer=new myNormalClass();
-			Array.Sort(sItems,0,Records,mycomparer);
+			IComparer comparer=new AscendingComparer();
+			Array.Sort(sItems,0,Records,comparer);
 			// The selection follows its item to its new index.
 			for(int i=0;i<Records;i++)
 			{

@@ -11,7 +11,7 @@ namespace SolveVex
     public class KRDB
     {
         public string FileName;
-        public FileStream KRDBFileSystem;
+        public FileStream KRDBFileStream;
         public BinaryReader RecordRead;
         public BinaryWriter RecordWrite;
         public int DBOffset;
@@ -136,7 +136,7 @@ namespace SolveVex
             {
 
 
-                KRDBFileSystem = new FileStream(fname, tmode);
+                KRDBFileStream = new FileStream(fname, tmode);
 
 
             }
@@ -147,8 +147,8 @@ namespace SolveVex
 
 
             }
-            RecordRead=new BinaryReader(KRDBFileSystem);
-            RecordWrite = new BinaryWriter(KRDBFileSystem);
+            RecordRead=new BinaryReader(KRDBFileStream);
+            RecordWrite = new BinaryWriter(KRDBFileStream);
             FileName = fname;
             
             FileOpen = 1;
@@ -162,10 +162,10 @@ namespace SolveVex
 			
             // The FileOpen check makes a second close do nothing.
             if (FileOpen == 0) return;
-            KRDBFileSystem.Flush();
+            KRDBFileStream.Flush();
             RecordRead.Close();
             RecordWrite.Close();
-            KRDBFileSystem.Close();
+            KRDBFileStream.Close();
             FileOpen = 0;
         }
         
