@@ -6,21 +6,10 @@ Partial Class MainForm
         MyBase.Dispose(disposing)
     End Sub
 
-    Friend WithEvents ExtraMenuItem1 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem2 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem3 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem4 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem5 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem6 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem7 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem8 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem9 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem10 As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
-    Friend WithEvents ExtraMenuItem11 As System.Windows.Forms.MenuItem
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
     Friend WithEvents InputPanel1 As Microsoft.WindowsCE.Forms.InputPanel
     Friend WithEvents MiKeyClicks As System.Windows.Forms.MenuItem

@@ -48,9 +48,6 @@ Public Class MainForm
     Friend WithEvents USDAWB As SolveVex.ColorButtons
     Friend WithEvents chart As AlroRia.KR.charts
 
-    Dim ExtraFile() As String = New String(11) {}
-    Dim ExtraArg() As String = New String(11) {}
-
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
