@@ -442,7 +442,7 @@ Partial Public Class Diarys
         If Ld.OpenDatabase(SolveVex.Support.apppath() & "Diarys\" & DayFile, FileMode.Open) = 0 Then
             Return (0)
         End If
-        ' The offset slot written by upldatelastmeal holds the last meal id handed out. A missing
+        ' The offset slot written by updatelastmeal holds the last meal id handed out. A missing
         ' file gives 0, so the first meal of a day gets id 1.
         Ld.OffsetReadRecord(1)
         lmeal = Ld.IntField(0)
@@ -453,7 +453,7 @@ Partial Public Class Diarys
 
     End Function
 
-    Public Sub upldatelastmeal(ByVal newmeal As Integer)
+    Public Sub updatelastmeal(ByVal newmeal As Integer)
 
         Dim Ld As SolveVex.KRDB
 
@@ -603,11 +603,11 @@ Partial Public Class Diarys
 
             Dim lrec As Integer
 
-            ' The counter is bumped and written before Ld opens the file, because upldatelastmeal
+            ' The counter is bumped and written before Ld opens the file, because updatelastmeal
             ' opens and closes the file itself. If the later open fails, the id is still used up.
             lrec = getlastmeal()
             lrec += 1
-            upldatelastmeal(lrec)
+            updatelastmeal(lrec)
 
             If Ld.OpenDatabase(SolveVex.Support.apppath() & "Diarys\" & DayFile, FileMode.OpenOrCreate) = 0 Then
                 SolveVex.Game.bad.Play()

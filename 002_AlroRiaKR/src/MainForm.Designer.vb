@@ -6,10 +6,10 @@ Partial Class MainForm
         MyBase.Dispose(disposing)
     End Sub
 
-    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpShop As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpOverView As System.Windows.Forms.MenuItem
+    Friend WithEvents SettingsMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents HelpMenu As System.Windows.Forms.MenuItem
     Friend WithEvents MainMenu1 As System.Windows.Forms.MainMenu
     Friend WithEvents InputPanel1 As Microsoft.WindowsCE.Forms.InputPanel
     Friend WithEvents MiKeyClicks As System.Windows.Forms.MenuItem
@@ -25,20 +25,20 @@ Partial Class MainForm
     Friend WithEvents ProgramMenu As System.Windows.Forms.MenuItem
     Friend WithEvents MIRegister As System.Windows.Forms.MenuItem
     Friend WithEvents MIAbout As System.Windows.Forms.MenuItem
-    Friend WithEvents Settings As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem5 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem6 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem7 As System.Windows.Forms.MenuItem
+    Friend WithEvents MITargets As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpDiary As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpDish As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpFoods As System.Windows.Forms.MenuItem
     Friend WithEvents HelpIcon As System.Windows.Forms.PictureBox
-    Friend WithEvents MenuItem17 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem8 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem9 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem10 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem11 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem12 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem13 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem14 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem15 As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpMap As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpUSDAFull As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpUSDAWeight As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpSep2 As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpEdit As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpSep1 As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpPaste As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpSep3 As System.Windows.Forms.MenuItem
+    Friend WithEvents MIHelpNutrients As System.Windows.Forms.MenuItem
 
     'Windows Form Designer requires the following procedure
     'It can be modified using the Windows Form Designer.  
@@ -47,31 +47,31 @@ Partial Class MainForm
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(MainForm))
         Me.MainMenu1 = New System.Windows.Forms.MainMenu()
         Me.ProgramMenu = New System.Windows.Forms.MenuItem()
-        Me.Settings = New System.Windows.Forms.MenuItem()
+        Me.MITargets = New System.Windows.Forms.MenuItem()
         Me.MIAbout = New System.Windows.Forms.MenuItem()
         Me.MIRegister = New System.Windows.Forms.MenuItem()
         Me.MISep = New System.Windows.Forms.MenuItem()
         Me.MIUnload = New System.Windows.Forms.MenuItem()
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem()
+        Me.SettingsMenu = New System.Windows.Forms.MenuItem()
         Me.MiSound = New System.Windows.Forms.MenuItem()
         Me.MiAutoPID = New System.Windows.Forms.MenuItem()
         Me.MiAutoCaps = New System.Windows.Forms.MenuItem()
         Me.MiKeyClicks = New System.Windows.Forms.MenuItem()
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem3 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem12 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem5 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem6 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem7 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem8 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem9 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem10 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem11 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem13 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem14 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem15 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem17 = New System.Windows.Forms.MenuItem()
+        Me.HelpMenu = New System.Windows.Forms.MenuItem()
+        Me.MIHelpOverView = New System.Windows.Forms.MenuItem()
+        Me.MIHelpSep1 = New System.Windows.Forms.MenuItem()
+        Me.MIHelpShop = New System.Windows.Forms.MenuItem()
+        Me.MIHelpDiary = New System.Windows.Forms.MenuItem()
+        Me.MIHelpDish = New System.Windows.Forms.MenuItem()
+        Me.MIHelpFoods = New System.Windows.Forms.MenuItem()
+        Me.MIHelpUSDAFull = New System.Windows.Forms.MenuItem()
+        Me.MIHelpUSDAWeight = New System.Windows.Forms.MenuItem()
+        Me.MIHelpSep2 = New System.Windows.Forms.MenuItem()
+        Me.MIHelpEdit = New System.Windows.Forms.MenuItem()
+        Me.MIHelpPaste = New System.Windows.Forms.MenuItem()
+        Me.MIHelpSep3 = New System.Windows.Forms.MenuItem()
+        Me.MIHelpNutrients = New System.Windows.Forms.MenuItem()
+        Me.MIHelpMap = New System.Windows.Forms.MenuItem()
         Me.InputPanel1 = New Microsoft.WindowsCE.Forms.InputPanel()
         Me.FoodPics = New System.Windows.Forms.ImageList()
         Me.FoodPicsSM = New System.Windows.Forms.ImageList()
@@ -79,24 +79,24 @@ Partial Class MainForm
         Me.HelpIcon = New System.Windows.Forms.PictureBox()
         Me.ClipBox = New System.Windows.Forms.TextBox()
         Me.MainMenu1.MenuItems.Add(Me.ProgramMenu)
-        Me.MainMenu1.MenuItems.Add(Me.MenuItem2)
-        Me.MainMenu1.MenuItems.Add(Me.MenuItem1)
-        Me.ProgramMenu.MenuItems.Add(Me.Settings)
+        Me.MainMenu1.MenuItems.Add(Me.SettingsMenu)
+        Me.MainMenu1.MenuItems.Add(Me.HelpMenu)
+        Me.ProgramMenu.MenuItems.Add(Me.MITargets)
         Me.ProgramMenu.MenuItems.Add(Me.MIAbout)
         Me.ProgramMenu.MenuItems.Add(Me.MIRegister)
         Me.ProgramMenu.MenuItems.Add(Me.MISep)
         Me.ProgramMenu.MenuItems.Add(Me.MIUnload)
         Me.ProgramMenu.Text = "Program"
-        Me.Settings.Text = "Targets"
+        Me.MITargets.Text = "Targets"
         Me.MIAbout.Text = "About"
         Me.MIRegister.Text = "Register"
         Me.MISep.Text = "-"
         Me.MIUnload.Text = "Unload"
-        Me.MenuItem2.MenuItems.Add(Me.MiSound)
-        Me.MenuItem2.MenuItems.Add(Me.MiAutoPID)
-        Me.MenuItem2.MenuItems.Add(Me.MiAutoCaps)
-        Me.MenuItem2.MenuItems.Add(Me.MiKeyClicks)
-        Me.MenuItem2.Text = "Settings"
+        Me.SettingsMenu.MenuItems.Add(Me.MiSound)
+        Me.SettingsMenu.MenuItems.Add(Me.MiAutoPID)
+        Me.SettingsMenu.MenuItems.Add(Me.MiAutoCaps)
+        Me.SettingsMenu.MenuItems.Add(Me.MiKeyClicks)
+        Me.SettingsMenu.Text = "Settings"
         Me.MiSound.Checked = True
         Me.MiSound.Text = "Sound"
         Me.MiAutoPID.Checked = True
@@ -105,35 +105,35 @@ Partial Class MainForm
         Me.MiAutoCaps.Text = "Auto Caps"
         Me.MiKeyClicks.Checked = True
         Me.MiKeyClicks.Text = "Key Clicks"
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem3)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem12)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem4)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem5)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem6)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem7)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem8)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem9)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem10)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem11)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem13)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem14)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem15)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem17)
-        Me.MenuItem1.Text = "Help"
-        Me.MenuItem3.Text = "OverView"
-        Me.MenuItem12.Text = "-"
-        Me.MenuItem4.Text = "Shopping List"
-        Me.MenuItem5.Text = "Diary"
-        Me.MenuItem6.Text = "Recipes and Dishes"
-        Me.MenuItem7.Text = "Custom Foods"
-        Me.MenuItem8.Text = "USDA Full"
-        Me.MenuItem9.Text = "USDA Weight"
-        Me.MenuItem10.Text = "-"
-        Me.MenuItem11.Text = "Ingredient Edit Form"
-        Me.MenuItem13.Text = "Ingredient Paste Form"
-        Me.MenuItem14.Text = "-"
-        Me.MenuItem15.Text = "Nutrients"
-        Me.MenuItem17.Text = "Full Help Map"
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpOverView)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpSep1)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpShop)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpDiary)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpDish)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpFoods)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpUSDAFull)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpUSDAWeight)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpSep2)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpEdit)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpPaste)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpSep3)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpNutrients)
+        Me.HelpMenu.MenuItems.Add(Me.MIHelpMap)
+        Me.HelpMenu.Text = "Help"
+        Me.MIHelpOverView.Text = "OverView"
+        Me.MIHelpSep1.Text = "-"
+        Me.MIHelpShop.Text = "Shopping List"
+        Me.MIHelpDiary.Text = "Diary"
+        Me.MIHelpDish.Text = "Recipes and Dishes"
+        Me.MIHelpFoods.Text = "Custom Foods"
+        Me.MIHelpUSDAFull.Text = "USDA Full"
+        Me.MIHelpUSDAWeight.Text = "USDA Weight"
+        Me.MIHelpSep2.Text = "-"
+        Me.MIHelpEdit.Text = "Ingredient Edit Form"
+        Me.MIHelpPaste.Text = "Ingredient Paste Form"
+        Me.MIHelpSep3.Text = "-"
+        Me.MIHelpNutrients.Text = "Nutrients"
+        Me.MIHelpMap.Text = "Full Help Map"
         Me.FoodPics.Images.Add(CType(resources.GetObject("resource"), System.Drawing.Image))
         Me.FoodPics.Images.Add(CType(resources.GetObject("resource1"), System.Drawing.Image))
         Me.FoodPics.Images.Add(CType(resources.GetObject("resource2"), System.Drawing.Image))

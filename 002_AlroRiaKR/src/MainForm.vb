@@ -49,7 +49,7 @@ Public Class MainForm
     Friend WithEvents chart As AlroRia.KR.charts
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Game.ReadSettings()
 
@@ -372,7 +372,7 @@ Public Class MainForm
         shop.Visible = True
     End Sub
 
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIUnload.Click
+    Private Sub MIUnload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIUnload.Click
         Application.Exit()
     End Sub
 
@@ -386,77 +386,77 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub MenuItem11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem11.Click
+    Private Sub MIHelpEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpEdit.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaEdit.htm")
 
     End Sub
 
-    Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
+    Private Sub MIHelpOverView_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpOverView.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaMain.htm")
 
     End Sub
 
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub MIHelpShop_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpShop.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaShop.htm")
 
     End Sub
 
-    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
+    Private Sub MIHelpDiary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpDiary.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaDiary.htm")
 
     End Sub
 
-    Private Sub MenuItem6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
+    Private Sub MIHelpDish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpDish.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaDish.htm")
 
     End Sub
 
-    Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
+    Private Sub MIHelpFoods_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpFoods.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaFood.htm")
     End Sub
 
-    Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
+    Private Sub MIHelpUSDAFull_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpUSDAFull.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaUSDAF.htm")
     End Sub
 
-    Private Sub MenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem9.Click
+    Private Sub MIHelpUSDAWeight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpUSDAWeight.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaUSDAW.htm")
     End Sub
 
-    Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
+    Private Sub MIHelpPaste_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpPaste.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaPaste.htm")
     End Sub
 
-    Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem15.Click
+    Private Sub MIHelpNutrients_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpNutrients.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaNutrients.htm")
     End Sub
 
-    Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MIHelpTargets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaTargets.htm")
     End Sub
 
-    Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+    Private Sub MIHelpMap_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIHelpMap.Click
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaMap.htm")
     End Sub
 
-    Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MIHelpTutor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Game.page.Play()
         runie("file://" & apppath() & "\Help\AlroRiaTuter.htm")
     End Sub
 
-    Private Sub Settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Settings.Click
+    Private Sub MITargets_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MITargets.Click
         Game.page.Play()
         Dim setT As New SetTargets
         setT.ShowDialog()
@@ -529,7 +529,7 @@ Public Class MainForm
         setT.Dispose()
     End Sub
     ''' <summary>
-    ''' Returns exactly "Registered", "Demo Expired" or "Demo, N Days Left". Form1_Load compares
+    ''' Returns exactly "Registered", "Demo Expired" or "Demo, N Days Left". MainForm_Load compares
     ''' against the first two literally, so any change to that text must be made in both places.
     ''' </summary>
     Function CheckRegdat(ByRef tregval As String) As String

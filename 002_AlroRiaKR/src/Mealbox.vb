@@ -289,7 +289,7 @@ Public Class MealBox
         If RBDesert.Checked Then EDOther.Enabled = False
     End Sub
 
-    Private Sub RBRBSnack_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBSnack.CheckedChanged
+    Private Sub RBSnack_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RBSnack.CheckedChanged
         If RBSnack.Checked Then EDOther.Enabled = False
     End Sub
 

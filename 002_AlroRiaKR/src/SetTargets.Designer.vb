@@ -20,11 +20,11 @@ Partial Class SetTargets
         Me.sodlabel = New System.Windows.Forms.Label
         Me.cholabel = New System.Windows.Forms.Label
         Me.MainMenu1 = New System.Windows.Forms.MainMenu
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem
-        Me.MenuItem3 = New System.Windows.Forms.MenuItem
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem
-        Me.MenuItem5 = New System.Windows.Forms.MenuItem
+        Me.FormMenu = New System.Windows.Forms.MenuItem
+        Me.MICancel = New System.Windows.Forms.MenuItem
+        Me.HelpMenu = New System.Windows.Forms.MenuItem
+        Me.MIFormHelp = New System.Windows.Forms.MenuItem
+        Me.MINutrients = New System.Windows.Forms.MenuItem
         Me.InputPanel1 = New Microsoft.WindowsCE.Forms.InputPanel
         Me.TPanel = New System.Windows.Forms.Panel
         Me.Label2 = New System.Windows.Forms.Label
@@ -93,31 +93,31 @@ Partial Class SetTargets
         '
         'MainMenu1
         '
-        Me.MainMenu1.MenuItems.Add(Me.MenuItem1)
-        Me.MainMenu1.MenuItems.Add(Me.MenuItem2)
+        Me.MainMenu1.MenuItems.Add(Me.FormMenu)
+        Me.MainMenu1.MenuItems.Add(Me.HelpMenu)
         '
-        'MenuItem1
+        'FormMenu
         '
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem3)
-        Me.MenuItem1.Text = "Form"
+        Me.FormMenu.MenuItems.Add(Me.MICancel)
+        Me.FormMenu.Text = "Form"
         '
-        'MenuItem3
+        'MICancel
         '
-        Me.MenuItem3.Text = "Cancel"
+        Me.MICancel.Text = "Cancel"
         '
-        'MenuItem2
+        'HelpMenu
         '
-        Me.MenuItem2.MenuItems.Add(Me.MenuItem4)
-        Me.MenuItem2.MenuItems.Add(Me.MenuItem5)
-        Me.MenuItem2.Text = "Help"
+        Me.HelpMenu.MenuItems.Add(Me.MIFormHelp)
+        Me.HelpMenu.MenuItems.Add(Me.MINutrients)
+        Me.HelpMenu.Text = "Help"
         '
-        'MenuItem4
+        'MIFormHelp
         '
-        Me.MenuItem4.Text = "Form Help"
+        Me.MIFormHelp.Text = "Form Help"
         '
-        'MenuItem5
+        'MINutrients
         '
-        Me.MenuItem5.Text = "Nutrients"
+        Me.MINutrients.Text = "Nutrients"
         '
         'TPanel
         '
@@ -189,9 +189,9 @@ Partial Class SetTargets
     Friend WithEvents cholabel As System.Windows.Forms.Label
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem5 As System.Windows.Forms.MenuItem
+    Friend WithEvents FormMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents HelpMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents MICancel As System.Windows.Forms.MenuItem
+    Friend WithEvents MIFormHelp As System.Windows.Forms.MenuItem
+    Friend WithEvents MINutrients As System.Windows.Forms.MenuItem
 End Class

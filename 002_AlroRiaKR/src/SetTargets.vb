@@ -351,18 +351,18 @@ Public Class SetTargets
 
     End Sub
 
-    Private Sub MenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
+    Private Sub MICancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MICancel.Click
         Me.DialogResult = DialogResult.Cancel
 
     End Sub
 
-    Private Sub MenuItem4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub MIFormHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MIFormHelp.Click
         ' The #Targets fragment opens the diary help page at its Targets section. The path is
         ' built from apppath() so the help files are looked up beside the application.
         runie("file://" & apppath() & "\Help\AlroRiaDiary.htm?#Targets")
     End Sub
 
-    Private Sub MenuItem5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
+    Private Sub MINutrients_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MINutrients.Click
         runie("file://" & apppath() & "\Help\AlroRiaNutrients.htm")
     End Sub
 End Class

@@ -252,7 +252,7 @@ Public Class USDAWeight
         USDAupdate()
     End Sub
 
-    Private Sub DualSelector_ValueChanged(ByVal tvalue As Integer) Handles ClickerBox.ValueChange
+    Private Sub ClickerBox_ValueChanged(ByVal tvalue As Integer) Handles ClickerBox.ValueChange
         USDAupdate()
     End Sub
 

@@ -62,20 +62,20 @@ Public Class ProgramTests
                             t.fcalbox.Text = "100"
                             Tap(t.fbutton)
                         End Sub)
-        main.Settings.PerformClick()
+        main.MITargets.PerformClick()
         Assert.Equal({"2400", "70", "250", "240", "30", "2400", "70", "0", "0", "True"}, shown)
         Dialogs.Enqueue(Sub(f)
                             CType(f, SetTargets).calbox.Text = "1"
                             Tap(CType(f, SetTargets).cbutton)
                         End Sub)
-        main.Settings.PerformClick()
+        main.MITargets.PerformClick()
 
         main = Start()
         Dialogs.Enqueue(Sub(f)
                             shown = {CType(f, SetTargets).calbox.Text, CType(f, SetTargets).fcalbox.Text}
                             Tap(CType(f, SetTargets).cbutton)
                         End Sub)
-        main.Settings.PerformClick()
+        main.MITargets.PerformClick()
         Assert.Equal({"2000", "100"}, shown)
         Dim diary = main.Diary
         diary.AddMealMenu.PerformClick()
@@ -186,7 +186,7 @@ Public Class ProgramTests
     Public Sub HelpEntriesLaunchTheirPages()
         main = Start()
         Dim pages = Launches(Sub()
-                                 For Each item In {main.MenuItem3, main.MenuItem4, main.MenuItem5, main.MenuItem6, main.MenuItem7, main.MenuItem8, main.MenuItem9, main.MenuItem11, main.MenuItem13, main.MenuItem15, main.MenuItem17}
+                                 For Each item In {main.MIHelpOverView, main.MIHelpShop, main.MIHelpDiary, main.MIHelpDish, main.MIHelpFoods, main.MIHelpUSDAFull, main.MIHelpUSDAWeight, main.MIHelpEdit, main.MIHelpPaste, main.MIHelpNutrients, main.MIHelpMap}
                                      item.PerformClick()
                                  Next
                                  Tap(main.HelpB)
@@ -199,16 +199,16 @@ Public Class ProgramTests
                                                  End Sub)
                                  main.FoodDB.ClipPasteMenu.PerformClick()
                                  Dialogs.Enqueue(Sub(f)
-                                                     CType(f, About).MenuItem4.PerformClick()
+                                                     CType(f, About).MIRegisterHelp.PerformClick()
                                                      Tap(CType(f, About).cbutton)
                                                  End Sub)
                                  main.MIAbout.PerformClick()
                                  Dialogs.Enqueue(Sub(f)
-                                                     CType(f, SetTargets).MenuItem4.PerformClick()
-                                                     CType(f, SetTargets).MenuItem5.PerformClick()
+                                                     CType(f, SetTargets).MIFormHelp.PerformClick()
+                                                     CType(f, SetTargets).MINutrients.PerformClick()
                                                      Tap(CType(f, SetTargets).cbutton)
                                                  End Sub)
-                                 main.Settings.PerformClick()
+                                 main.MITargets.PerformClick()
                              End Sub)
         Assert.Equal(22, pages.Length)
         For Each line In pages

@@ -21,11 +21,11 @@ Partial Class About
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents InputPanel1 As Microsoft.WindowsCE.Forms.InputPanel
     Friend WithEvents DemoLab As System.Windows.Forms.Label
-    Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+    Friend WithEvents FormMenu As System.Windows.Forms.MenuItem
+    Friend WithEvents MIRegisterHelp As System.Windows.Forms.MenuItem
+    Friend WithEvents MICancel As System.Windows.Forms.MenuItem
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
+    Friend WithEvents HelpMenu As System.Windows.Forms.MenuItem
 
     'NOTE: The following procedure is required by the Windows Form Designer
     'It can be modified using the Windows Form Designer.  
@@ -35,10 +35,10 @@ Partial Class About
         Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(About))
         Me.InputPanel1 = New Microsoft.WindowsCE.Forms.InputPanel()
         Me.MainMenu1 = New System.Windows.Forms.MainMenu()
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem3 = New System.Windows.Forms.MenuItem()
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem()
+        Me.FormMenu = New System.Windows.Forms.MenuItem()
+        Me.MICancel = New System.Windows.Forms.MenuItem()
+        Me.HelpMenu = New System.Windows.Forms.MenuItem()
+        Me.MIRegisterHelp = New System.Windows.Forms.MenuItem()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
@@ -54,26 +54,26 @@ Partial Class About
         '
         'MainMenu1
         '
-        Me.MainMenu1.MenuItems.Add(Me.MenuItem1)
-        Me.MainMenu1.MenuItems.Add(Me.MenuItem3)
+        Me.MainMenu1.MenuItems.Add(Me.FormMenu)
+        Me.MainMenu1.MenuItems.Add(Me.HelpMenu)
         '
-        'MenuItem1
+        'FormMenu
         '
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem2)
-        Me.MenuItem1.Text = "Form"
+        Me.FormMenu.MenuItems.Add(Me.MICancel)
+        Me.FormMenu.Text = "Form"
         '
-        'MenuItem2
+        'MICancel
         '
-        Me.MenuItem2.Text = "Cancel"
+        Me.MICancel.Text = "Cancel"
         '
-        'MenuItem3
+        'HelpMenu
         '
-        Me.MenuItem3.MenuItems.Add(Me.MenuItem4)
-        Me.MenuItem3.Text = "Help"
+        Me.HelpMenu.MenuItems.Add(Me.MIRegisterHelp)
+        Me.HelpMenu.Text = "Help"
         '
-        'MenuItem4
+        'MIRegisterHelp
         '
-        Me.MenuItem4.Text = "Register Help"
+        Me.MIRegisterHelp.Text = "Register Help"
         '
         'Label1
         '

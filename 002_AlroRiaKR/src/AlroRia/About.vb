@@ -94,12 +94,12 @@ Public Class About
         Me.DialogResult = DialogResult.OK
     End Sub
 
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
+    Private Sub MIRegisterHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MIRegisterHelp.Click
         ' The path is built from the application folder, so Help\Register.htm must sit beside the
         ' program.
         Call runie("file://" & apppath() & "\Help\Register.htm")
     End Sub
-    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
+    Private Sub MICancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MICancel.Click
         Me.DialogResult = DialogResult.Cancel
     End Sub
 
