@@ -70,20 +70,6 @@ Public Class About
         P.Dispose()
     End Sub
 
-    Private Sub SetTargets_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
-        Dim g As System.Drawing.Graphics = e.Graphics
-        Dim P As New System.Drawing.Pen(System.Drawing.Color.Black)
-
-        P.Color = Color.AliceBlue
-        g.DrawLine(P, 1, Me.Height - 2, 1, 1)
-        g.DrawLine(P, 1, 1, Me.Width - 2, 1)
-        P.Color = Color.SteelBlue
-        g.DrawLine(P, Me.Width - 2, 1, Me.Width - 2, Me.Height - 2)
-        g.DrawLine(P, Me.Width - 2, Me.Height - 2, 1, Me.Height - 2)
-
-        P.Dispose()
-    End Sub
-
     Private Sub CancelB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbutton.Click
         ' On a modal form, setting DialogResult closes the form and returns this value from
         ' ShowDialog.
