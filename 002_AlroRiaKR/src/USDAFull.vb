@@ -225,25 +225,25 @@ Public Class USDAFull : Inherits Panel
     Private Sub lookupcheck(ByVal tx As String)
         ' manages lookups  ****************************************
 
-        Dim lookrec As Long
+        Dim foundrecord As Long
 
         If tx = "" Then Exit Sub
         If FileOpen = 0 Then Exit Sub
-        Dim tmpv As Integer
-        ' tmpv is the highest top record that still fills all seven rows.
-        tmpv = maxnum - 6
-        lookrec = USDAlookup(tx)
+        Dim maxshown As Integer
+        ' maxshown is the highest top record that still fills all seven rows.
+        maxshown = maxnum - 6
+        foundrecord = USDAlookup(tx)
 
         ' A match in the last page scrolls to that page and selects the matching row; with 10713
         ' records, record 10710 shows at top record 10707 in row 3.
-        If lookrec > tmpv Then
+        If foundrecord > maxshown Then
             ' Setting the scroll value redraws the list through RecordScroll_ValueChanged, so the
             ' rows exist with their record numbers before the selection is made.
-            RecordScroll.Value = tmpv
-            USDARecords.Items(CInt(lookrec - tmpv)).Selected = True
+            RecordScroll.Value = maxshown
+            USDARecords.Items(CInt(foundrecord - maxshown)).Selected = True
         Else
 
-            RecordScroll.Value = CInt(lookrec)
+            RecordScroll.Value = CInt(foundrecord)
             USDARecords.Items(0).Selected = True
 
         End If
@@ -258,7 +258,7 @@ Public Class USDAFull : Inherits Panel
         ' binary search for proper record  *************************
 
         Dim tdesc As String
-        Dim up, down, cent, uz, dz, zc, slow As Long
+        Dim up, down, cent, lastup, lastdown, lastcent, passes As Long
         USDAlookup = 0
         If FileOpen = 0 Then Exit Function
 
@@ -268,7 +268,7 @@ Public Class USDAFull : Inherits Panel
         Else
             cent = usdarecordsx(USDARecords.SelectedIndices(0))
         End If
-        uz = 0 : dz = 0 : zc = 0
+        lastup = 0 : lastdown = 0 : lastcent = 0
         Do
             getUSDArecord(cent)
             tdesc = brUSDA.ReadString()
@@ -281,12 +281,12 @@ Public Class USDAFull : Inherits Panel
             End If
             ' If up, down and cent did not change since the last pass the search can make no more
             ' progress, so it stops here instead of looping.
-            If uz = up And dz = down And zc = cent Then
+            If lastup = up And lastdown = down And lastcent = cent Then
                 USDAlookup = cent
                 LookUp.ForeColor = Color.FromArgb(255, 0, 0)
                 Exit Function
             End If
-            uz = up : dz = down : zc = cent
+            lastup = up : lastdown = down : lastcent = cent
             If targstr.ToUpper > Mid(tdesc, 1, Len(targstr)).ToUpper Then
                 down = cent
                 cent = down + (up - down + 1) \ 2
@@ -303,10 +303,10 @@ Public Class USDAFull : Inherits Panel
                 LookUp.ForeColor = Color.FromArgb(255, 0, 0)
                 Exit Function
             End If
-            slow = slow + 1
+            passes = passes + 1
             ' Upper bound on passes; about 14 halvings cover 10713 records, so 25 leaves room for
             ' the uneven steps.
-            If slow > 25 Then
+            If passes > 25 Then
                 MsgBox("Too Much")
                 USDAlookup = cent
                 LookUp.ForeColor = Color.FromArgb(255, 0, 0)
@@ -420,8 +420,8 @@ Public Class USDAFull : Inherits Panel
     End Sub
 
     Private Function getmypath() As String
-        Dim dataDir As String = System.Reflection.Assembly.GetExecutingAssembly.GetName().CodeBase
-        Dim dirPath As String = IO.Path.GetDirectoryName(New Uri(dataDir).LocalPath)
+        Dim codeBase As String = System.Reflection.Assembly.GetExecutingAssembly.GetName().CodeBase
+        Dim dirPath As String = IO.Path.GetDirectoryName(New Uri(codeBase).LocalPath)
         Return dirPath
     End Function
 

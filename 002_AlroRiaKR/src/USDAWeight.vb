@@ -287,80 +287,80 @@ Public Class USDAWeight
     End Sub
 
     Public Function USDAlookup(ByVal targstr As String) As Long
-        Dim mybrack As Long = 0
-        Dim tb As Long
-        Dim tstr As String
-        Dim tull, tuu As Long
-        Dim errcnt As Long = 0
-        Dim idxcnt As Long = 0
-        Dim mybtemp As Long = 0
-        Dim myrb As Long = 0
+        Dim lastcent As Long = 0
+        Dim cent As Long
+        Dim tdesc As String
+        Dim down, up As Long
+        Dim lastup As Long = 0
+        Dim passes As Long = 0
+        Dim lastdown As Long = 0
+        Dim found As Long = 0
 
         If FileOpen = 0 Then
             Exit Function
         End If
 
-        tuu = maxnum
-        tull = 1    'Initial Seed  
+        up = maxnum
+        down = 1    'Initial Seed  
 
         ' The search starts from the selected row's record, or from the middle when nothing is
         ' selected. 925 / 2 rounds to even, giving 462.
         If USDARecords.SelectedIndices.Count = 0 Then
-            tb = maxnum / 2
+            cent = maxnum / 2
         Else
-            tb = usdarecordsx(USDARecords.SelectedIndices(0))
+            cent = usdarecordsx(USDARecords.SelectedIndices(0))
         End If
 
         ' This is a binary search over names sorted in ascending upper-case order. It compares
         ' only the first Len(targstr) characters, so a prefix matches.
         Do While 0 = 0
-            Call getUSDArecord(tb)
-            tstr = brUSDA.ReadString
-            If Mid(tstr, 1, Len(targstr)).ToUpper = targstr.ToUpper Then
-                myrb = tb
+            Call getUSDArecord(cent)
+            tdesc = brUSDA.ReadString
+            If Mid(tdesc, 1, Len(targstr)).ToUpper = targstr.ToUpper Then
+                found = cent
                 ' Black lookup text means the prefix matched. Red means the returned record is
                 ' only the nearest probe.
                 LookUp.ForeColor = System.Drawing.Color.FromArgb(0, 0, 0)
                 Exit Do
             End If
-            ' errcnt, mybtemp and mybrack hold the previous pass's upper bound, lower bound and
+            ' lastup, lastdown and lastcent hold the previous pass's upper bound, lower bound and
             ' probe. If none of them moved, the search cannot progress and stops on a miss.
-            If errcnt = tuu And tull = mybtemp And mybrack = tb Then
-                myrb = tb
+            If lastup = up And down = lastdown And lastcent = cent Then
+                found = cent
                 LookUp.ForeColor = System.Drawing.Color.FromArgb(255, 0, 0)
                 Exit Do
             End If
-            errcnt = tuu
-            mybtemp = tull
-            mybrack = tb
-            If targstr.ToUpper > Mid(tstr, 1, Len(targstr)).ToUpper Then
-                tull = tb
-                tb = tull + (tuu - tull + 1) \ 2
+            lastup = up
+            lastdown = down
+            lastcent = cent
+            If targstr.ToUpper > Mid(tdesc, 1, Len(targstr)).ToUpper Then
+                down = cent
+                cent = down + (up - down + 1) \ 2
             Else
-                tuu = tb
-                tb = tuu - ((tuu - tull) / 2) - 1
-                If tb < 1 Then
-                    tb = 1
+                up = cent
+                cent = up - ((up - down) / 2) - 1
+                If cent < 1 Then
+                    cent = 1
                 End If
             End If
             ' A probe outside the bounds also means no match. The last probe is still returned so
             ' the list lands near the target.
-            If tb > tuu Or tb < tull Then
-                myrb = tb
+            If cent > up Or cent < down Then
+                found = cent
                 LookUp.ForeColor = System.Drawing.Color.FromArgb(255, 0, 0)
                 Exit Do
             End If
-            idxcnt += 1
+            passes += 1
             ' Ten halvings already cover 1024 records, so 25 probes is only a safety stop.
-            If idxcnt > 25 Then
+            If passes > 25 Then
                 MsgBox("Too Much")
-                myrb = tb
+                found = cent
                 LookUp.ForeColor = System.Drawing.Color.FromArgb(255, 0, 0)
                 Exit Do
             End If
         Loop
 
-        Return (myrb)
+        Return (found)
 
     End Function
 
@@ -455,9 +455,9 @@ Public Class USDAWeight
     End Sub
 
     Private Function getmypath() As String
-        Dim appPath As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
-        Dim myparh As String = System.IO.Path.GetDirectoryName(New Uri(appPath).LocalPath)
-        getmypath = myparh
+        Dim codeBase As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
+        Dim dirPath As String = System.IO.Path.GetDirectoryName(New Uri(codeBase).LocalPath)
+        getmypath = dirPath
     End Function
 
     Private Sub getUSDArecord(ByVal trec As Long)
