@@ -30,7 +30,7 @@ Public Class Importer
     Sub New()
         Me.Location = New System.Drawing.Point(5, 130)
         Me.Size = New System.Drawing.Size(224, 89)
-        Me.BackColor = System.Drawing.Color.FromArgb(CType(236, Byte), CType(220, Byte), CType(128, Byte))
+        Me.BackColor = System.Drawing.Color.FromArgb(236, 220, 128)
 
         ItemScroll = New System.Windows.Forms.VScrollBar
         ItemScroll.Location = New System.Drawing.Point(4, 6)
@@ -60,7 +60,7 @@ Public Class Importer
         PullMult.Width = 72
         PullMult.NumOnly = True
         PullMult.Multiline = False
-        PullMult.BackColor = Color.FromArgb(CType(248, Byte), CType(241, Byte), CType(207, Byte))
+        PullMult.BackColor = Color.FromArgb(248, 241, 207)
         PullMult.Font = New Drawing.Font("Tahoma", 8.25, System.Drawing.FontStyle.Regular)
         ' Starting at 1 shows the food unscaled until the user types a multiplier.
         PullMult.Text = "1"
@@ -95,7 +95,7 @@ Public Class Importer
         Desc.Locked = True
         Desc.Multiline = True
         Desc.TextAlign = HorizontalAlignment.Center
-        Desc.BackColor = Color.FromArgb(CType(248, Byte), CType(241, Byte), CType(207, Byte))
+        Desc.BackColor = Color.FromArgb(248, 241, 207)
         Desc.Font = New Drawing.Font("Tahoma", 8.25, System.Drawing.FontStyle.Bold)
         Me.Controls.Add(Me.Desc)
 
@@ -257,7 +257,6 @@ Public Class Importer
         Dim curval As Integer 'current character's ascii value to be checked if it is valid
         Dim port As String = "" 'Portion being checked  
         Dim finport As String 'Final formed string that will be outputted
-        Dim outport As String = "" 'The final string concatenation for output
         Dim i As Integer
         Dim items() As String
         Dim idx As Integer
@@ -311,8 +310,7 @@ Public Class Importer
         ' The rest of the portion text starts at i, the first character the scan stopped on. If
         ' every character was numeric, i is Length + 1 and Mid returns an empty string. Example:
         ' "1 1/2 cup" times 2 gives an amount of 3 followed by " cup".
-        outport = cvtdisplay(tFloat) & " " & Mid(portstr, i, 999)
-        Return outport
+        Return cvtdisplay(tFloat) & " " & Mid(portstr, i, 999)
     End Function
     Function cvtfrac(ByVal tstr As String) As Single
         'Convert a simple fraction which typically looks something like 

@@ -695,27 +695,21 @@ Public Class MainForm
         ClipBox.Text = ""
         m_msg.Msg = WM_PASTE
         MessageWindow.SendMessage(m_msg)
-        Dim trec As String
-        trec = ClipBox.Text
-        FoodClip.ImportString(trec)
+        FoodClip.ImportString(ClipBox.Text)
     End Sub
 
     Public Sub FoodDB_doProcPaste() Handles FoodDB.doProcPaste
         ClipBox.Text = ""
         m_msg.Msg = WM_PASTE
         MessageWindow.SendMessage(m_msg)
-        Dim trec As String
-        trec = ClipBox.Text
-        FoodClip.ImportString(trec)
+        FoodClip.ImportString(ClipBox.Text)
     End Sub
 
     Public Sub Diary_doProcPaste() Handles Diary.doProcPaste
         ClipBox.Text = ""
         m_msg.Msg = WM_PASTE
         MessageWindow.SendMessage(m_msg)
-        Dim trec As String
-        trec = ClipBox.Text
-        FoodClip.ImportString(trec)
+        FoodClip.ImportString(ClipBox.Text)
     End Sub
 
     ''' <summary>

@@ -17,7 +17,7 @@ Public Class SetTargets
     Private Sub SetTargets_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Location = New Point(6, 50)
         ' This repeats the designer's background colour.
-        Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(99, Byte), Integer), CType(CType(251, Byte), Integer), CType(CType(99, Byte), Integer))
+        Me.BackColor = System.Drawing.Color.FromArgb(99, 251, 99)
         ' The buttons take Me.BackColor as an argument, so the colour must be set on the line
         ' above before they are created; moving this after the buttons would pass them the
         ' designer colour instead.

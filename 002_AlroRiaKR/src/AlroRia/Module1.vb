@@ -204,16 +204,8 @@ New Byte(128) {}, tproc)
     ''' Returns the folder of the running assembly's CodeBase, as given by Path.GetDirectoryName.
     ''' </summary>
     Public Function apppath() As String
-        Dim aname As [Assembly]
-        Dim tstr As String
-        Dim tstr2 As String
-
-        aname = [Assembly].GetExecutingAssembly()
-        tstr = aname.GetName.CodeBase
-        tstr2 = IO.Path.GetDirectoryName(New Uri(tstr).LocalPath)
-        apppath = (tstr2)
-
-
+        Dim codeBase As String = [Assembly].GetExecutingAssembly().GetName.CodeBase
+        Return IO.Path.GetDirectoryName(New Uri(codeBase).LocalPath)
     End Function
 
     ''' <summary>
@@ -289,10 +281,7 @@ New Byte(128) {}, tproc)
                 ValY = iy.sortItem.SubItems(iy.sortColumn).Text
 
 
-                Dim iResult As Integer
-                iResult = ValX.CompareTo(ValY) * (IIf(ascending, 1, -1))
-
-                Return iResult
+                Return ValX.CompareTo(ValY) * IIf(ascending, 1, -1)
             End Function
 
 
