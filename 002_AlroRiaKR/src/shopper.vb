@@ -11,7 +11,7 @@ Public Class shopper : Inherits Windows.Forms.Control
     Friend WithEvents clearB As ColorButtons
     Friend WithEvents deleteB As ColorButtons
     Friend WithEvents MainLabel As System.Windows.Forms.Label
-    Friend WithEvents mL1 As ShopList
+    Friend WithEvents ItemList As ShopList
 
     Sub New()
         Me.Location = New Point(0, 0)
@@ -69,15 +69,15 @@ Public Class shopper : Inherits Windows.Forms.Control
                              "BitMaps.yellowdn.gif", "Clear List", Me.BackColor, 125, 220, 120, 16)
         Controls.Add(clearB)
 
-        mL1 = New ShopList
-        mL1.Left = 1
-        mL1.Top = 29
-        mL1.Height = 159
-        mL1.Width = 238
-        mL1.FileName = "SList"
+        ItemList = New ShopList
+        ItemList.Left = 1
+        ItemList.Top = 29
+        ItemList.Height = 159
+        ItemList.Width = 238
+        ItemList.FileName = "SList"
 
-        Me.Controls.Add(mL1)
-        mL1.BackColor = Color.FromArgb(255, 255, 153)
+        Me.Controls.Add(ItemList)
+        ItemList.BackColor = Color.FromArgb(255, 255, 153)
 
     End Sub
     Public Property Image() As Image
@@ -89,7 +89,7 @@ Public Class shopper : Inherits Windows.Forms.Control
         End Set
     End Property
     Sub addtolist(ByVal sel As Boolean, ByVal desc As String, ByVal note As String)
-        mL1.AddRecord(desc)
+        ItemList.AddRecord(desc)
         bell.Play()
     End Sub
     Private Sub addB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles addB.Click
@@ -99,7 +99,7 @@ Public Class shopper : Inherits Windows.Forms.Control
         End If
         ' Demo mode is RegFlg = 0. Ten records are allowed and an add at ten or more is refused.
         ' VB "And" does not short-circuit, so RecordCount is read even when registered.
-        If RegFlg = 0 And (mL1.RecordCount >= 10) Then
+        If RegFlg = 0 And (ItemList.RecordCount >= 10) Then
             MessageBox.Show(("Only 10 Items are allowed in Demo Mode."), (ProgName & " Demo"), MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1)
             edbox.Focus()
             Exit Sub
@@ -111,13 +111,13 @@ Public Class shopper : Inherits Windows.Forms.Control
         End If
         bell.Play()
         ' The record is added before the box is cleared, so it takes the typed text.
-        mL1.AddRecord(edbox.Text)
+        ItemList.AddRecord(edbox.Text)
         edbox.Text = ""
     End Sub
 
     Private Sub deleteB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles deleteB.Click
         ' The pin sound plays whatever DeleteRecord does with the selection.
-        mL1.DeleteRecord(mL1.SelectedRecord)
+        ItemList.DeleteRecord(ItemList.SelectedRecord)
         pin.Play()
     End Sub
 
@@ -130,7 +130,7 @@ Public Class shopper : Inherits Windows.Forms.Control
             Exit Sub
         Else
             wosh.Play()
-            mL1.ClearList()
+            ItemList.ClearList()
             edbox.Focus()
         End If
     End Sub

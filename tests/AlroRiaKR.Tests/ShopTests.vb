@@ -19,22 +19,22 @@ Public Class ShopTests
     End Sub
 
     Private Function Names() As String()
-        Return shop.mL1.sItems.Take(shop.mL1.RecordCount).Select(Function(i) i.ItemName & If(i.Status = 1, "*", "")).ToArray()
+        Return shop.ItemList.sItems.Take(shop.ItemList.RecordCount).Select(Function(i) i.ItemName & If(i.Status = 1, "*", "")).ToArray()
     End Function
 
     ''' <summary>The pen on a row of the list: x 5 is the circle, x 50 the name.</summary>
     Private Sub Pen(x As Integer, row As Integer, Optional holdMs As Integer = 0)
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, x, row * 12 + 6, 0)
-        Raise(shop.mL1, "OnMouseDown", e)
+        Raise(shop.ItemList, "OnMouseDown", e)
         Dim until = Now.AddMilliseconds(holdMs)
         While Now < until
             Application.DoEvents()
         End While
-        Raise(shop.mL1, "OnMouseUp", e)
+        Raise(shop.ItemList, "OnMouseUp", e)
     End Sub
 
     Private Function ListMenu(name As String) As MenuItem
-        Return CType(GetType(ShopList).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(shop.mL1), MenuItem)
+        Return CType(GetType(ShopList).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(shop.ItemList), MenuItem)
     End Function
 
     <Fact>
@@ -56,10 +56,10 @@ Public Class ShopTests
         Assert.Equal({"milk", "bread*"}, Names())
         Answers.Enqueue("No")
         Tap(shop.clearB)
-        Assert.Equal(2, shop.mL1.RecordCount)
+        Assert.Equal(2, shop.ItemList.RecordCount)
         Answers.Enqueue("Yes")
         Tap(shop.clearB)
-        Assert.Equal(0, shop.mL1.RecordCount)
+        Assert.Equal(0, shop.ItemList.RecordCount)
         Quit(main)
     End Sub
 
@@ -68,7 +68,7 @@ Public Class ShopTests
         AddItem("bread")
         AddItem("eggs")
         Dim shown = False
-        Dim menu = CType(GetType(ShopList).GetField("PopMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(shop.mL1), ContextMenu)
+        Dim menu = CType(GetType(ShopList).GetField("PopMenu", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(shop.ItemList), ContextMenu)
         AddHandler menu.Popup, Sub()
                                    shown = True
                                    CloseMenuSoon(menu)
@@ -79,7 +79,7 @@ Public Class ShopTests
         Assert.Equal({"bread"}, Names())
         Answers.Enqueue("Yes")
         ListMenu("ClearMenu").PerformClick()
-        Assert.Equal(0, shop.mL1.RecordCount)
+        Assert.Equal(0, shop.ItemList.RecordCount)
         Quit(main)
     End Sub
 
@@ -89,7 +89,7 @@ Public Class ShopTests
             AddItem("item " & i)
         Next
         Assert.Contains("Only 10 Items are allowed in Demo Mode.", Messages)
-        Assert.Equal(10, shop.mL1.RecordCount)
+        Assert.Equal(10, shop.ItemList.RecordCount)
         Quit(main)
     End Sub
 
@@ -98,7 +98,7 @@ Public Class ShopTests
         For i = 10 To 29
             shop.addtolist(False, "item " & i, "")
         Next
-        Dim list = shop.mL1
+        Dim list = shop.ItemList
         Dim offset = GetType(ShopList).GetField("OffSet", BindingFlags.NonPublic Or BindingFlags.Instance)
         ' Lets go of the pen shortly after it went down on the scroll bar.
         Dim release As New Timer With {.Interval = 50}
