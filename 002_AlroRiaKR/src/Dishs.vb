@@ -373,11 +373,9 @@ Public Class Dishs
         DishList.Items.Clear() : ItemList.Items.Clear()
         DishList.BeginUpdate()
         DishList.Items.Clear() : ItemList.Items.Clear()
-        Dim a As ListViewItem, ttitle, t As String
+        Dim a As ListViewItem, t As String
         For Each t In Directory.GetFiles(curdishtarget)
             a = New ListViewItem
-            ttitle = GetFile(t)
-            Dim tDir As String = getdir(t)
             a.Text = GetDishDescription(t)
             a.SubItems.Add(t)
             DishList.Items.Add(a)
@@ -392,7 +390,7 @@ Public Class Dishs
     End Sub
 
     Private Sub DishList_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DishList.SelectedIndexChanged
-        Dim a$, b$, c$, d$
+        Dim tdesc$, tnotes$, tport$, tserv$
         If curdishtype = "" Then Exit Sub
         Dim z As Integer
         For z = 0 To DishList.Items.Count - 1
@@ -410,14 +408,14 @@ Public Class Dishs
                 DishSel.Sod = 0
                 DishSel.Weight = 0
                 DishSel.Record = 0
-                ReadDishData(curdishfile, a, c, d, b)
-                curdishport = c
-                ' d is a String passed to a ByRef Single, so the value comes back through string
-                ' conversion before this CType.
-                curdishservings = CType(d, Single)
-                curdishname = a
-                curdishinstructions = b
-                DishSel.Desc = a
+                ReadDishData(curdishfile, tdesc, tport, tserv, tnotes)
+                curdishport = tport
+                ' tserv is a String passed to a ByRef Single, so the value comes back through
+                ' string conversion before this CType.
+                curdishservings = CType(tserv, Single)
+                curdishname = tdesc
+                curdishinstructions = tnotes
+                DishSel.Desc = tdesc
                 ' For 4 servings and portion "cup", this gives "4, cup servings".
                 DishSel.Port = Format(curdishservings) & ", " & curdishport & " servings"
                 DishServingSel.Desc = DishList.Items(z).Text
