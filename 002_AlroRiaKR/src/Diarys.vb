@@ -299,8 +299,6 @@ Partial Public Class Diarys
         Dim stime As String
         Dim disptime As String
         Dim tc As Integer
-        Dim desct As String
-        Dim newdesct As String
         Dim newt As Integer
         Dim newh As Integer
         Dim mind As Integer
@@ -477,16 +475,9 @@ Partial Public Class Diarys
     Public Sub DeleteMeal(ByVal tRec As Integer)
         Dim Ld As SolveVex.KRDB
         Dim ctr As Integer
-        Dim stime As String
         Dim tc As Integer
-        Dim newt As Double
-        Dim newh As Double
-        Dim mind As Double
         Dim mealcount As Integer
         Dim tmeal As Integer
-        Dim desct As String
-        Dim newdesct As String
-        Dim cnt As Integer
         Dim FName As String
 
         Ld = New SolveVex.KRDB
@@ -546,7 +537,6 @@ Partial Public Class Diarys
 
 
         Dim Ld As SolveVex.KRDB
-        Dim itm As System.Windows.Forms.ListViewItem
         Dim sretrec As Long
         Dim cnt As Integer
         Dim mealtime As DateTime = Convert.ToDateTime(ttime)
@@ -748,7 +738,6 @@ Partial Public Class Diarys
         If curmealidx = -1 Then Exit Sub
 
         Dim tctrl As Integer
-        Dim lpdx As Integer
         Dim retval As Long
         Dim tmeal As Integer
 
@@ -773,9 +762,7 @@ Partial Public Class Diarys
 
     Private Sub DeleteDayMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteDayMenu.Click
 
-        Dim lpdx As Integer
         Dim retval As Long
-        Dim tmeal As Integer
         Dim FName As String
 
         If curmealidx = -1 Then Exit Sub
@@ -1054,7 +1041,6 @@ Partial Public Class Diarys
         lastmod = holdmod
 
         Dim tctrl As Integer
-        Dim lpdx As Integer
         Dim retval As Long
         Dim tfood As Integer
 
@@ -1166,8 +1152,6 @@ Partial Public Class Diarys
 
         Dim td As GetPaste
         Dim Ld As SolveVex.KRDB
-        Dim retrec As Integer
-        Dim sretrec As Integer
 
         td = New GetPaste
 

@@ -83,9 +83,9 @@ Public Class Foods
     Public Sub getcats(ByVal SelFile As String)
 
         Dim item As ListViewItem, tFo As String
-        Dim res As String, tpath As String
+        Dim res As String
 
-        Dim ttype As Integer = -1, tidx As Integer = -1, i As Integer
+        Dim ttype As Integer = -1, tidx As Integer = -1
 
         ' Cleared so that handlers testing curcatfile = "" do nothing until a category is selected
         ' again.
@@ -94,7 +94,7 @@ Public Class Foods
         curcatname = ""
 
         Dim tDes As String = ""
-        Dim Desc As String, IDX As Integer, tPar As String, timage As Single = 0
+        Dim timage As Single = 0
 
         CatImage.Visible = False
         CatList.Items.Clear()
@@ -334,8 +334,6 @@ Public Class Foods
     ''' selected again.
     ''' </summary>
     Public Sub getfooddetails(ByVal selItem As String)
-        Dim Desc As String, IDX As Integer, tPar As String
-        Dim tcal, tfat, tcho, tsod, tcrb, tfib, tpro As Single
         Dim tmidx As Integer, i As Integer, A As Integer = 0
 
         SelectedLabel.Text = ""
@@ -456,7 +454,7 @@ Public Class Foods
     ''' </summary>
     Private Sub DeleteItem(ByVal trec As Integer)
         Dim DB As New KRDB, fDB As New KRDB
-        Dim ea As Boolean, i As Integer
+        Dim ea As Boolean
         DB.AddStringField(60)
         DB.AddStringField(40)
         DB.AddSingleField(7)
