@@ -82,10 +82,9 @@ Public Class Foods
     ''' </summary>
     Public Sub getcats(ByVal SelFile As String)
 
-        Dim item As ListViewItem, tFo As String
-        Dim res As String
+        Dim item As ListViewItem
 
-        Dim ttype As Integer = -1, tidx As Integer = -1
+        Dim ttype As Integer = -1
 
         ' Cleared so that handlers testing curcatfile = "" do nothing until a category is selected
         ' again.
@@ -105,8 +104,6 @@ Public Class Foods
 
         For Each MyFile As String In allf
             item = New ListViewItem
-            tFo = GetFile(MyFile)
-            res = getdir(MyFile)
             Call GetCatDat(MyFile, tDes, timage)
             item.Text = tDes
             ' timage is a Single and is converted to the integer ImageIndex because Option Strict
