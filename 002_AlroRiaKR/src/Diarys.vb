@@ -787,7 +787,6 @@ Partial Public Class Diarys
         Dim Ctr As Integer
         Dim cnt As Integer
         Dim tc As Integer
-        Dim itrunning As Integer
         Dim itindex As Integer = -1
         Dim mcal As Single = 0
         Dim mpro As Single = 0
@@ -818,7 +817,6 @@ Partial Public Class Diarys
 
         DiaryDetail.Items.Clear()
 
-        itrunning = 0
         tc = Ld.RecordCount()
         For Ctr = 1 To tc
             Ld.ReadRecord(Ctr)

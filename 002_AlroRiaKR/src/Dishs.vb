@@ -915,8 +915,7 @@ Public Class Dishs
 
     Private Sub DeleteItemMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteItemMenu.Click
         LastMod = holdmod
-        Dim z As Integer, cnt As Integer, ans As Integer
-        cnt = 0
+        Dim z As Integer, ans As Integer
         For z = 0 To ItemList.Items.Count - 1
             If ItemList.Items.Item(z).Selected = True Then
                 ' Selecting a separator or total row stops the loop. Only the first confirmed

@@ -331,7 +331,7 @@ Public Class Foods
     ''' selected again.
     ''' </summary>
     Public Sub getfooddetails(ByVal selItem As String)
-        Dim tmidx As Integer, i As Integer, A As Integer = 0
+        Dim i As Integer, A As Integer = 0
 
         SelectedLabel.Text = ""
         Dim DB As New KRDB
@@ -371,7 +371,7 @@ Public Class Foods
 
         ' Sorting happens after loading, so the IDX values already set keep pointing at file
         ' records.
-        tmidx = SortList(FoodList, foodord, foodorddir, 0, selItem)
+        SortList(FoodList, foodord, foodorddir, 0, selItem)
         FoodList.EndUpdate()
     End Sub
 
